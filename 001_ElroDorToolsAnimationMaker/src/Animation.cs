@@ -8,6 +8,7 @@ using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using Timer = System.Windows.Forms.Timer;
+using static ElroDor.Tools.Common.CommonTools;
 
 namespace ElroDor.Tools.AnimationMaker
 {

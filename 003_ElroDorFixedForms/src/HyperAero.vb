@@ -1839,7 +1839,8 @@ Public Class HyperAero
     End Sub
 
     ''' <summary>
-    ''' Slide-in step. Top moves up by SpeedOfSlide2 until it is at or above RealTop.
+    ''' Slide-in step. Top moves up by SpeedOfSlide2 until it is at RealTop; the last step stops
+    ''' there.
     ''' </summary>
     Private Sub tsh_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsh.Tick
         If Me.DesignMode Then Return
@@ -1848,7 +1849,7 @@ Public Class HyperAero
             If t1.Enabled Then Return
             RaiseEvent AfterStartAnimationFinish(Me)
         Else
-            Top = Top - SpeedOfSlide2
+            Top = Math.Max(Top - SpeedOfSlide2, RealTop)
         End If
     End Sub
     ''' <summary>
@@ -1862,9 +1863,8 @@ Public Class HyperAero
         tend.Interval = speedv
         Select Case EndAnimationMode
             Case AnimationMode.Slide
-                ' The stop test needs Top to equal exactly screen height minus 2. Only a Top that
-                ' lands on that value ends the slide and closes.
-                If Me.Top = My.Computer.Screen.Bounds.Height - 2 Then
+                ' The slide ends and the form closes once Top reaches screen height minus 2.
+                If Me.Top >= My.Computer.Screen.Bounds.Height - 2 Then
                     tend.Enabled = False
                     RealClose = True
                     Me.Close()
@@ -2433,11 +2433,11 @@ Public Class HyperAero
 
     ''' <summary>
     ''' Runs on activation, deactivation and first show, scheduling InvalidateNonClientArea through
-    ''' CallAfter.b with 500 and no arguments.
+    ''' CallAfter.AfterThat with 500 and no arguments.
     ''' </summary>
     Private Sub HyperAero_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown, Me.Deactivate
         Dim c As New CallAfter
-        c.b(500, New EasyAction(AddressOf InvalidateNonClientArea), New Object() {})
+        c.AfterThat(500, New EasyAction(AddressOf InvalidateNonClientArea), New Object() {})
     End Sub
 
 #End Region
@@ -2457,7 +2457,8 @@ Public Class HyperAero
         ''' whatever the state of the form's handle.
         ''' </summary>
         Public Sub New()
-            Dim cp As New CreateParams
+            ' An empty caption rather than none: Mono's CreateHandle cannot take a missing caption.
+            Dim cp As New CreateParams With {.Caption = ""}
             CreateHandle(cp)
         End Sub
 
