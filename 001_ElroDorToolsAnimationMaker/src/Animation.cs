@@ -125,8 +125,7 @@ namespace ElroDor.Tools.AnimationMaker
 						overshoot = (remaining < step);
 					}
 					// When the distance left is smaller than one step, the value jumps straight to
-					// ToValue and the loop ends. For example, at 98 heading to 100 with a step of
-					// 5, the remaining 2 is less than 5, so the value is set to 100.
+					// ToValue and the loop ends.
 					if (value + step != ToValue)
 					{
 						if (overshoot)
@@ -149,6 +148,12 @@ namespace ElroDor.Tools.AnimationMaker
 					// sets the remaining Duration on a restart.
 					elapsed += interval;
 					Thread.Sleep(interval);
+				}
+				// When the distance is not a whole number of steps, the loop ends one step short
+				// and the last write takes the value straight to ToValue.
+				if (value - increment != ToValue)
+				{
+					member.Value = ToValue;
 				}
 			}
 		}
@@ -197,7 +202,8 @@ namespace ElroDor.Tools.AnimationMaker
 				int elapsed = 0;
 				timer.Enabled = true;
 				timer.Interval = interval;
-				timer.Tick += delegate (object sender, EventArgs e)
+				EventHandler tick = null;
+				tick = delegate (object sender, EventArgs e)
 				{
 					bool overshoot;
 					int remaining = (Member.Value < ToValue) ? ((Member.Value < ToValue) ? (ToValue - Member.Value) : (Member.Value - ToValue)) : ((Member.Value < ToValue) ? ((ToValue - Member.Value) * -1) : ((Member.Value - ToValue) * -1));
@@ -221,12 +227,15 @@ namespace ElroDor.Tools.AnimationMaker
 					if (Step == ToValue)
 					{
 						timer.Dispose();
+						Member.Value = ToValue;
 						return;
 					}
 					// Same external-change check as in IntegerAnimation: a value that differs from
 					// the last one written restarts the animation with the time left.
 					if (!PlayAnimationWithAnyValue && Operators.ConditionalCompareObjectNotEqual(Interaction.CallByName(ParentClass, MemberName, CallType.Get, new object[0]), Step - change, false))
 					{
+						// The restart attaches its own handler to the timer, so this one leaves it.
+						timer.Tick -= tick;
 						timer.Dispose();
 						this.BackgroundIntegerAnimation(ParentClass, MemberName, ToValue, Duration - elapsed, EachTimeChange, timer);
 						return;
@@ -235,6 +244,7 @@ namespace ElroDor.Tools.AnimationMaker
 					elapsed += interval;
 					Step += change;
 				};
+				timer.Tick += tick;
 				return timer;
 			}
 		}
