@@ -745,7 +745,7 @@ Public MustInherit Class UseHyperAero
         FrmHyperAero.CustomSoundLocation = CustomSoundLocation
         FrmHyperAero.StartAnimationMode = StartAnimationMode
         FrmHyperAero.EndAnimationMode = EndAnimationMode
-        FrmHyperAero.RightToLeft = RightToLeft
+        FrmHyperAero.RightToLeft = If(RightToLeft, System.Windows.Forms.RightToLeft.Yes, System.Windows.Forms.RightToLeft.No)
         FrmHyperAero.BackgroundImage = BackgroundImage
         FrmHyperAero.BackColor = BackColor
         FrmHyperAero.ForeColor = ForeColor

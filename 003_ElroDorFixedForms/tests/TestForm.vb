@@ -34,5 +34,7 @@ Public Class TestForm
         StartAnimationMode = AnimationMode.None
         Show()
         Assert.True(Pump.Until(Function() Finished))
+        ' Lets the glass reset that each show schedules 300 ms on pass first.
+        Pump.Wait(400)
     End Sub
 End Class
