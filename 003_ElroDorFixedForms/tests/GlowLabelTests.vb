@@ -14,6 +14,37 @@ Public Class GlowLabelTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Which labels the form takes as glow labels, seen through AutoSetLabelsTextAlignToTopLeft: a
+    ''' label that ShowLabel takes gets TopLeft, one it passes over keeps its alignment.
+    ''' </summary>
+    <Fact>
+    Sub ShowLabelTakesEachLabelOnceAndNoneThatIsCompletelyHidden()
+        Using Form As New TestForm With {.AutoSetLabelsTextAlignToTopLeft = True}
+            Dim Taken = Function(Label As Label)
+                            Label.TextAlign = ContentAlignment.BottomRight
+                            Form.ShowLabel(Label)
+                            Return Label.TextAlign = ContentAlignment.TopLeft
+                        End Function
+            Dim Inner As New Label With {.AutoSize = True}
+            Dim Box As New Panel
+            Box.Controls.Add(Inner)
+            Form.Controls.Add(Box)
+            Form.ShowAndWait()
+            Assert.True(Taken(Inner))
+            Assert.False(Taken(Inner))
+            Form.HideLabel(Inner)
+            Assert.True(Taken(Inner))
+            Form.CompleteHide(Inner)
+            Assert.False(Taken(Inner))
+            Form.UnsetCompleteHide(Inner)
+            Assert.True(Taken(Inner))
+            Inner.TextAlign = ContentAlignment.BottomRight
+            Form.ReShowLabels()
+            Assert.Equal(ContentAlignment.TopLeft, Inner.TextAlign)
+        End Using
+    End Sub
+
     Private Shared Function Inked(ByVal Draw As Action(Of Graphics)) As Rectangle
         Using Surface As New Bitmap(200, 60)
             Using g = Graphics.FromImage(Surface)
