@@ -15,6 +15,14 @@ Public Class UseHyperAeroTests
         Public Sub Push()
             Update()
         End Sub
+        Public Sub SetWindowStyle(ByVal Icon As Icon)
+            RealTop = 123
+            RealOpacity = 0.8
+            BeforeFadeOpacity = 0.1
+            StartupActive = False
+            CloseBox = False
+            RealIcon = Icon
+        End Sub
     End Class
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -34,9 +42,15 @@ Public Class UseHyperAeroTests
             .SpeedOfFade2 = 0.1, .SpeedOfEndFade = 0.3, .BackgroundGradient = Blend, .AeroEnabled = False,
             .AutoAeroChange = False, .AeroBackgroundEnabled = False, .GlowValue = 4, .AutoShowLabels = False,
             .RightToLeft = True, .BackgroundImage = Image, .BackColor = Color.Olive, .ForeColor = Color.Navy,
-            .CustomSoundLocation = "sound.wav"}
+            .CustomSoundLocation = "sound.wav", .CustomSound = New IO.MemoryStream}
+        Dim Icon As New Icon(SystemIcons.Application, 16, 16)
+        s.SetWindowStyle(Icon)
         s.Push()
         Dim w = s.Window
+        Assert.Equal({123.0, 0.8, 0.1}, {w.RealTop, w.RealOpacity, w.BeforeFadeOpacity})
+        Assert.False(w.StartupActive Or w.CloseBox)
+        Assert.Same(Icon, w.RealIcon)
+        Assert.Same(s.CustomSound, w.CustomSound)
         Assert.Equal({30, 300, 7, 5, 9, 4}, {w.SpeedOfFade, w.SpeedOfTurnGradient, w.SpeedOfTurnGradient2, w.SpeedOfSlide, w.SpeedOfSlide2, w.GlowValue})
         Assert.Equal(HyperAero.LocationMode.Right, w.StartLocation)
         Assert.Equal({HyperAero.AnimationMode.Slide, HyperAero.AnimationMode.Slide}, {w.StartAnimationMode, w.EndAnimationMode})
