@@ -147,7 +147,6 @@ namespace ElroDor.Tools.AnimationMaker.Tests
             PictureBox Picture = new PictureBox { Image = Red };
             using (Form Form = Shown(Picture))
             {
-                List<Color> Seen = new List<Color>();
                 Thread Fade = new Animation().ImageFadeAnimation(Picture, "Image", Blue, 100, 0.25f);
                 Assert.True(PumpUntil(() => !Fade.IsAlive));
                 Application.DoEvents();
