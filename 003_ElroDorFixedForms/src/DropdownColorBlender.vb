@@ -9,7 +9,6 @@ Imports System.Windows.Forms.Design
 Friend Class DropdownColorBlender
     Inherits UserControl
 
-    Private ReadOnly EditorService As IWindowsFormsEditorService
     Private WithEvents BlendGrid As New PropertyGrid With {.Dock = DockStyle.Fill, .ToolbarVisible = False, .HelpVisible = False}
     Private Edited As GradientBlend
 
@@ -18,8 +17,11 @@ Friend Class DropdownColorBlender
     Public Property OldGradient As GradientBlend
     Public ReadOnly Property GradientSaver As New BSaver With {.Parent = Me}
 
+    ''' <summary>
+    ''' Built with the editor service that drops it down. The grid writes each edit back as it is
+    ''' made, so the drop-down needs nothing more of the service.
+    ''' </summary>
     Public Sub New(ByVal EditorService As IWindowsFormsEditorService)
-        Me.EditorService = EditorService
         Size = New Size(250, 200)
         Controls.Add(BlendGrid)
     End Sub
