@@ -121,15 +121,17 @@ namespace ElroDor.Tools.AnimationMaker.Tests
         [Fact]
         public void SizeAnimationEndsOnTheTarget()
         {
-            Panel Panel = new Panel { Size = new Size(40, 30) };
-            using (Form Form = Shown(Panel))
-            {
-                new Animation().SizeAnimation(Panel, "Size", new Size(70, 10), 100);
-                Assert.True(PumpUntil(() => Panel.Size == new Size(70, 10)));
-                Thread.Sleep(200);
-                Application.DoEvents();
-                Assert.Equal(new Size(70, 10), Panel.Size);
-            }
+            // Not a shown control's size: Mono would handle its redraw on the animation's threads.
+            Box Box = new Box { Size = new Size(40, 30) };
+            new Animation().SizeAnimation(Box, "Size", new Size(70, 10), 100);
+            Assert.True(PumpUntil(() => Box.Size == new Size(70, 10)));
+            Thread.Sleep(200);
+            Assert.Equal(new Size(70, 10), Box.Size);
+        }
+
+        public class Box
+        {
+            public Size Size { get; set; }
         }
 
         private static Bitmap Filled(Color Color)

@@ -60,7 +60,7 @@ Public Class GradientBlend
             P.AddEllipse(Bounds)
             Dim PGB As New PathGradientBrush(P)
             With PGB
-                .CenterPoint = New PointF(Bounds.Width / 2, Bounds.Height / 2)
+                .CenterPoint = New PointF(Bounds.X + Bounds.Width / 2, Bounds.Y + Bounds.Height / 2)
             End With
             PGB.InterpolationColors = CB
             ' The path brush only covers the ellipse, so the rectangle is first filled with

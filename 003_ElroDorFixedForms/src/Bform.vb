@@ -96,7 +96,7 @@ Friend Class BlurBehind
     End Property
     Public Overrides Function ToString() As String
         ' Doubled braces write literal braces around the text.
-        Return String.Format(System.Globalization.CultureInfo.InvariantCulture, "{{Enabled = {0}, Region = 0x{1:X}}}", Enabled, HRegion)
+        Return String.Format(System.Globalization.CultureInfo.InvariantCulture, "{{Enabled = {0}, Region = 0x{1}}}", Enabled, HRegion.ToString("X"))
     End Function
 
     <DllImport("Gdi32", EntryPoint:="CreateRectRgn")>

@@ -2260,7 +2260,6 @@ Public Class HyperAero
             BG = New BackgroundWorker
             BG.RunWorkerAsync()
             BG.Dispose()
-            BG = Nothing
         End If
         ' Setting Visible = False from outside plays the end animation. The form is made visible
         ' again at once, tend starts with a 1 ms interval, and the real hide happens later through

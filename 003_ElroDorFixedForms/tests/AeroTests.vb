@@ -20,6 +20,21 @@ Public Class AeroTests
     End Function
 
     <Fact>
+    Sub GlassChangedRightAfterShowIsResetSoonAfter()
+        Using Form As New TestForm With {.StartAnimationMode = HyperAero.AnimationMode.None}
+            Form.Show()
+            Form.AeroMargins = New AeroAPIs.MARGINS With {.Left = 1, .Right = 2, .Top = 3, .Bottom = 4}
+            Assert.True(Pump.Until(Function() Margins(Form).All(Function(m) m = -1)))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub BlurBehindToStringShowsTheRegionInHex()
+        Dim Blur As New BlurBehind(New IntPtr(1)) With {.Enabled = True, .HRegion = New IntPtr(&H1004)}
+        Assert.Equal("{Enabled = True, Region = 0x1004}", Blur.ToString)
+    End Sub
+
+    <Fact>
     Sub ResetAeroBackgroundGivesAFullBlackSheet()
         Using Form As New TestForm With {.BackColor = Color.Red, .GradientEnabled = True, .BackgroundImage = New Bitmap(4, 4)}
             Form.ShowAndWait()

@@ -59,10 +59,10 @@ Public Class GradientTests
         End Using
     End Sub
 
-    Private Shared Function Drawn(ByVal Options As GradientOptions) As Bitmap
-        Dim Surface As New Bitmap(100, 100)
+    Private Shared Function Drawn(ByVal Options As GradientOptions, Optional ByVal Offset As Integer = 0) As Bitmap
+        Dim Surface As New Bitmap(Offset + 100, Offset + 100)
         Using g = Graphics.FromImage(Surface)
-            GradientBlend.DrawGradient(g, RedToBlue, New Rectangle(0, 0, 100, 100), Options)
+            GradientBlend.DrawGradient(g, RedToBlue, New Rectangle(Offset, Offset, 100, 100), Options)
         End Using
         Return Surface
     End Function
@@ -84,6 +84,10 @@ Public Class GradientTests
         Using Radial = Drawn(New GradientOptions With {.Enabled = True, .GradientType = GradientType.Radial})
             Assert.True(Near(Color.Red, Radial.GetPixel(1, 1)))
             Assert.True(Near(Color.Blue, Radial.GetPixel(50, 50)))
+        End Using
+        ' Away from (0,0) the centre follows the bounds.
+        Using Moved = Drawn(New GradientOptions With {.Enabled = True, .GradientType = GradientType.Radial}, 100)
+            Assert.True(Near(Color.Blue, Moved.GetPixel(150, 150)))
         End Using
         Using Grey = Drawn(New GradientOptions With {.Enabled = False, .GradientType = GradientType.Radial})
             Dim Corner = Grey.GetPixel(1, 1)
