@@ -6,7 +6,8 @@
  * - DWM keeps the composition state (off at start) and the last colorization parameters set,
  *   and accepts frame and blur calls;
  * - GetWindowDC gives a device context on the window itself: under Mono an HDC is a libgdiplus
- *   Graphics, made here on the X window (libX11 and libgdiplus are loaded with dlopen);
+ *   Graphics, made here on the X window (libX11 and libgdiplus are loaded with dlopen), and
+ *   ReleaseDC deletes it;
  * - GetClientRect gives the window's client size;
  * - the GDI and theme calls succeed and draw nothing; ReleaseCapture and SendMessage are accepted.
  */
@@ -36,9 +37,10 @@ int DwmEnableBlurBehindWindow(void *hwnd, const void *blur_behind) { return 0; }
 int DwmGetColorizationParameters(COLORIZATION_PARAMS *params) { *params = colorization; return 0; }
 int DwmSetColorizationParameters(const COLORIZATION_PARAMS *params, unsigned int unknown) { colorization = *params; return 0; }
 
-/* The X display and the two libgdiplus/libX11 functions GetWindowDC and GetClientRect use. */
+/* The X display and the libgdiplus/libX11 functions GetWindowDC, ReleaseDC and GetClientRect use. */
 static void *display;
 static int (*create_from_drawable)(unsigned long, void *, void **);
+static int (*delete_graphics)(void *);
 static int (*get_geometry)(void *, unsigned long, unsigned long *, int *, int *, unsigned int *, unsigned int *, unsigned int *, unsigned int *);
 
 static int open_display(void)
@@ -50,7 +52,8 @@ static int open_display(void)
     void *(*open)(const char *) = (void *(*)(const char *))dlsym(x11, "XOpenDisplay");
     get_geometry = dlsym(x11, "XGetGeometry");
     create_from_drawable = dlsym(gdiplus, "GdipCreateFromXDrawable_linux");
-    if (!open || !get_geometry || !create_from_drawable) return 0;
+    delete_graphics = dlsym(gdiplus, "GdipDeleteGraphics");
+    if (!open || !get_geometry || !create_from_drawable || !delete_graphics) return 0;
     display = open(NULL);
     return display != NULL;
 }
@@ -61,6 +64,10 @@ int64_t GetWindowDC(void *hwnd)
     void *graphics = NULL;
     if (!open_display() || create_from_drawable((unsigned long)(uintptr_t)hwnd, display, &graphics) != 0) return 0;
     return (int64_t)(intptr_t)graphics;
+}
+int ReleaseDC(void *hwnd, void *hdc)
+{
+    return hdc && open_display() && delete_graphics(hdc) == 0;
 }
 int GetClientRect(void *hwnd, RECT *rect)
 {

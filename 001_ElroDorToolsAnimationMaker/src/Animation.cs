@@ -329,7 +329,8 @@ namespace ElroDor.Tools.AnimationMaker
 			{
 				// The frame is cloned from the member's current value, so each pass draws over the
 				// frame written on the previous pass.
-				frame = (Bitmap)AG.Member.Value.Clone();
+				// A member that holds no image yet fades in from a clear frame of the target's size.
+				frame = (AG.Member.Value == null) ? new Bitmap(target.Width, target.Height) : (Bitmap)AG.Member.Value.Clone();
 				graphics = Graphics.FromImage(frame);
 				// The identity matrix with alpha in the fourth row scales only the opacity of the
 				// drawn target image.
@@ -379,6 +380,7 @@ namespace ElroDor.Tools.AnimationMaker
 				imageAttributes = new ImageAttributes();
 				imageAttributes.SetColorMatrix(colorMatrix, ColorMatrixFlag.Default, ColorAdjustType.Bitmap);
 				graphics.DrawImage(target, new Rectangle(0, 0, target.Width, target.Height), 0, 0, target.Width, target.Height, GraphicsUnit.Pixel, imageAttributes);
+				imageAttributes.Dispose();
 				graphics.Dispose();
 				if (fadeIn)
 				{
@@ -409,6 +411,7 @@ namespace ElroDor.Tools.AnimationMaker
 					break;
 				}
 			}
+			target.Dispose();
 			if (AG.LoadFramesFirst)
 			{
 				this.frames = loadedFrames;
@@ -456,9 +459,10 @@ namespace ElroDor.Tools.AnimationMaker
 				{
 					return;
 				}
-				// The interval is Duration divided by the distance measured in units of the last
-				// digit. For 0 to 1 in 1000 ms with a step of 0.001, that is 1000 steps of 1 ms.
-				double interval = Duration / ((startValue < ToValue) ? ((ToValue - startValue) * (double)scale) : ((startValue - ToValue) * (double)scale));
+				// The interval is Duration divided by the number of steps: the distance measured in
+				// units of the last digit, over the units in one step. For 0 to 1 in 1000 ms with a
+				// step of 0.05, that is 100 units over 5, so 20 steps of 50 ms.
+				double interval = Duration / ((startValue < ToValue) ? ((ToValue - startValue) * (double)scale) : ((startValue - ToValue) * (double)scale)) * Math.Round(EachStep * scale);
 				double step = (startValue < ToValue) ? EachStep : (-EachStep);
 				double elapsed = 0.0;
 				AnimationArgument<double> animationArgument = new AnimationArgument<double>();

@@ -89,6 +89,12 @@ namespace ElroDor.Tools.AnimationMaker.Tests
                 Form.Opacity = 0.2;
                 new Animation().DoubleAnimation(Form, "Opacity", 0.9, 200, 0.01);
                 Assert.Equal(0.9, Form.Opacity, 3);
+                // A step of five units of its last digit still takes the whole duration.
+                Form.Opacity = 0.2;
+                Stopwatch Watch = Stopwatch.StartNew();
+                new Animation().DoubleAnimation(Form, "Opacity", 0.9, 400, 0.05);
+                Assert.True(Watch.ElapsedMilliseconds >= 300, Watch.ElapsedMilliseconds.ToString());
+                Assert.Equal(0.9, Form.Opacity, 3);
             }
         }
 
@@ -154,6 +160,10 @@ namespace ElroDor.Tools.AnimationMaker.Tests
                 Application.DoEvents();
                 Assert.Same(Blue, Picture.Image);
             }
+            // A picture that holds no image fades in from a clear frame.
+            PictureBox Empty = new PictureBox();
+            new Animation().ImageFadeAnimation(Empty, "Image", Blue, 100, 0.25f, false, false);
+            Assert.Same(Blue, Empty.Image);
         }
 
         [Fact]
@@ -187,7 +197,9 @@ namespace ElroDor.Tools.AnimationMaker.Tests
             Recorder Target = new Recorder { JumpAt = 10, JumpTo = 100 };
             new Animation().BackgroundIntegerAnimation(Target, "Value", 120, 200, 5);
             Assert.True(PumpUntil(() => Target.Value == 120));
-            Assert.Equal(105, Target.Writes[Target.Writes.IndexOf(10) + 1]);
+            PumpUntil(() => false, 300);
+            // One handler goes on from the new value; the replaced one writes nothing more.
+            Assert.Equal(new[] { 5, 10, 105, 110, 115, 120 }, Target.Writes);
         }
 
         [Fact]

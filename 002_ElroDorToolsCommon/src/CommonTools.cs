@@ -352,9 +352,11 @@ namespace ElroDor.Tools.Common
                 Values.Buttons = MsgBoxStyle.YesNoCancel;
             }
 
-            if ((Options & MsgBoxStyle.OkOnly) != 0)
+            // DefaultButton1 is 0, so the first button is the default when neither other bit is
+            // set.
+            if ((Options & (MsgBoxStyle.DefaultButton2 | MsgBoxStyle.DefaultButton3)) == MsgBoxStyle.DefaultButton1)
             {
-                Values.DefaultButton = MsgBoxStyle.OkOnly;
+                Values.DefaultButton = MsgBoxStyle.DefaultButton1;
             }
             else if ((Options & MsgBoxStyle.DefaultButton2) != 0)
             {
@@ -380,7 +382,8 @@ namespace ElroDor.Tools.Common
 
             Values.Help = (Options & MsgBoxStyle.MsgBoxHelp) != 0;
             Values.SystemModal = (Options & MsgBoxStyle.SystemModal) != 0;
-            Values.ApplicationModal = (Options & MsgBoxStyle.OkOnly) != 0;
+            // ApplicationModal is 0: a dialog is application-modal unless it is system-modal.
+            Values.ApplicationModal = (Options & MsgBoxStyle.SystemModal) == 0;
             // The full original flags are kept unchanged, so callers can still see any bits that
             // were not split out.
             Values.BaseStyle = Options;

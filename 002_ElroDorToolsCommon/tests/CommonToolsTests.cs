@@ -72,20 +72,23 @@ namespace ElroDor.Tools.Common.Tests
             Assert.Equal(MsgBoxStyle.DefaultButton2, Options.DefaultButton);
             Assert.True(Options.DoesHaveItDefaultButton);
             Assert.True(Options.RightToLeft && Options.RightToLeftLayout && Options.Help && Options.SystemModal);
+            Assert.False(Options.ApplicationModal);
             Assert.Equal(Style, Options.BaseStyle);
         }
 
         [Theory]
-        [InlineData(MsgBoxStyle.Critical | MsgBoxStyle.YesNoCancel | MsgBoxStyle.DefaultButton3, MsgBoxStyle.Critical, MsgBoxStyle.YesNoCancel, true)]
-        [InlineData(MsgBoxStyle.Question | MsgBoxStyle.AbortRetryIgnore | MsgBoxStyle.MsgBoxRight, MsgBoxStyle.Question, MsgBoxStyle.AbortRetryIgnore, false)]
-        [InlineData(MsgBoxStyle.Information | MsgBoxStyle.YesNo, MsgBoxStyle.Information, MsgBoxStyle.YesNo, false)]
-        [InlineData(MsgBoxStyle.OkCancel, (MsgBoxStyle)0, MsgBoxStyle.OkCancel, false)]
-        public void ExtractOptionsOfMsgBoxStyleMatchesEachIconAndButtons(MsgBoxStyle Style, MsgBoxStyle Icon, MsgBoxStyle Buttons, bool HasDefault)
+        [InlineData(MsgBoxStyle.Critical | MsgBoxStyle.YesNoCancel | MsgBoxStyle.DefaultButton3, MsgBoxStyle.Critical, MsgBoxStyle.YesNoCancel, MsgBoxStyle.DefaultButton3)]
+        [InlineData(MsgBoxStyle.Question | MsgBoxStyle.AbortRetryIgnore | MsgBoxStyle.MsgBoxRight, MsgBoxStyle.Question, MsgBoxStyle.AbortRetryIgnore, MsgBoxStyle.DefaultButton1)]
+        [InlineData(MsgBoxStyle.Information | MsgBoxStyle.YesNo, MsgBoxStyle.Information, MsgBoxStyle.YesNo, MsgBoxStyle.DefaultButton1)]
+        [InlineData(MsgBoxStyle.OkCancel, (MsgBoxStyle)0, MsgBoxStyle.OkCancel, MsgBoxStyle.DefaultButton1)]
+        public void ExtractOptionsOfMsgBoxStyleMatchesEachIconAndButtons(MsgBoxStyle Style, MsgBoxStyle Icon, MsgBoxStyle Buttons, MsgBoxStyle DefaultButton)
         {
             CommonTools.DialogOptions Options = new CommonTools().ExtractOptionsOfMsgBoxStyle(Style);
             Assert.Equal(Icon, Options.Icon);
             Assert.Equal(Buttons, Options.Buttons);
-            Assert.Equal(HasDefault, Options.DoesHaveItDefaultButton);
+            Assert.Equal(DefaultButton, Options.DefaultButton);
+            Assert.True(Options.DoesHaveItDefaultButton);
+            Assert.True(Options.ApplicationModal);
             Assert.Equal((Style & MsgBoxStyle.MsgBoxRight) != 0, Options.RightToLeft);
             Assert.False(Options.RightToLeftLayout);
         }

@@ -183,6 +183,9 @@ Public Class AeroAPIs
     <DllImport("user32")>
     Public Shared Function GetWindowDC(ByVal hWnd As IntPtr) As Long
     End Function
+    <DllImport("user32")>
+    Public Shared Function ReleaseDC(ByVal hWnd As IntPtr, ByVal hDC As IntPtr) As Integer
+    End Function
 
     <DllImport("gdi32")>
     Public Shared Function SelectObject(ByVal hdc As IntPtr, ByVal hgdiobj As IntPtr) As IntPtr

@@ -66,8 +66,12 @@ Public Class GradientBlend
             ' The path brush only covers the ellipse, so the rectangle is first filled with
             ' the first blend colour. Position 0 of a path gradient is the outer edge, so the
             ' corners outside the ellipse continue the edge colour.
-            G.FillRectangle(New SolidBrush(CB.Colors(0)), Bounds)
+            Using SB As New SolidBrush(CB.Colors(0))
+                G.FillRectangle(SB, Bounds)
+            End Using
             G.FillRectangle(PGB, Bounds)
+            PGB.Dispose()
+            P.Dispose()
         Else
             GB.InterpolationColors = CB
             G.FillRectangle(GB, Bounds)
@@ -91,10 +95,10 @@ End Class
 Public Class GradientOptions
     <Category("Appearance"),
      Description("set this or set gradient angel to change gradient angel."),
-     DefaultValue(GetType(LinearGradientMode), "Vertical")>
+     DefaultValue(GetType(LinearGradientMode), "Horizontal")>
     Public Property GradientMode As LinearGradientMode
     <Category("Appearance"),
-     DefaultValue(GetType(Single), "90"),
+     DefaultValue(GetType(Single), "0"),
      Description("set this or set gradient mode to change gradient angel.")>
     Public Property GradientAngel As Single
     ''' <summary>
@@ -171,6 +175,8 @@ Public Class BlendTypeEditor
         e.Graphics.FillRectangle(Brushes.White, e.Bounds)
         ' Cast the object as per the Source
         Dim GB As GradientBlend = CType(e.Value, GradientBlend) 'as standard
+        ' An unset blend, or one with no colours or points yet, leaves the swatch white.
+        If GB Is Nothing OrElse GB.iColor Is Nothing OrElse GB.iPoint Is Nothing Then Return
         Using br As New LinearGradientBrush(e.Bounds, Color.Black, Color.Black, LinearGradientMode.Horizontal)
             br.InterpolationColors = New ColorBlend() With {
                 .Colors = GB.iColor,

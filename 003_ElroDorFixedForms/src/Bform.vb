@@ -112,13 +112,16 @@ Public Class CallAfter
     Inherits Timer
     'this class was written so I didn't have to use the non GUI safe Timer from the Ancient "Timers" nameSpace
     Public Sub AfterThat(Wait As Integer, Action As [Delegate], ParamArray Args As Object())
-        ' Each call adds another Tick handler and none is removed. A second AfterThat on the
-        ' same instance runs both actions on the next tick.
-        AddHandler Tick, Sub(sender, e)
-                             ' Args must match the delegate's parameters in number and type.
-                             Action.DynamicInvoke(Args)
-                             Enabled = False
-                         End Sub
+        ' Each call adds a Tick handler that removes itself when it runs, so each action runs
+        ' once. A second AfterThat before the tick runs both actions on that tick.
+        Dim Handler As EventHandler = Nothing
+        Handler = Sub(sender, e)
+                      RemoveHandler Tick, Handler
+                      ' Args must match the delegate's parameters in number and type.
+                      Action.DynamicInvoke(Args)
+                      Enabled = False
+                  End Sub
+        AddHandler Tick, Handler
         ' Wait is in milliseconds.
         Interval = Wait
         Enabled = True

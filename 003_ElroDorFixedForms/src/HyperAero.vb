@@ -191,6 +191,8 @@ Public Class HyperAero
         Dim g As Graphics = Graphics.FromHdc(hdc)
 
         OnPaintNonClientArea(New PaintEventArgs(g, New Rectangle(New Point(g.ClipBounds.Location.X, g.ClipBounds.Location.Y), g.ClipBounds.Size.ToSize)))
+        g.Dispose()
+        AeroAPIs.ReleaseDC(Me.Handle, hdc)
     End Sub
 
 #End Region
@@ -633,8 +635,8 @@ Public Class HyperAero
             If AeroAPIs.GetThemeTextExtent(rdr.Handle, hdc, 0, 0, Text, -1, format, extent, boundingExtent) = 0 Then
                 sze = boundingExtent.ToRectangle.Size
             End If
-            Graphics.ReleaseHdc()
             AeroAPIs.SelectObject(hdc, oldFont)
+            Graphics.ReleaseHdc()
             AeroAPIs.DeleteObject(hFont)
             sze.Width += GlowSize
             sze.Height += GlowSize
@@ -766,12 +768,13 @@ Public Class HyperAero
             AeroAPIs.BitBlt(hdc, boundingExtent.Left, boundingExtent.Top, boundingExtent.Right - boundingExtent.Left, boundingExtent.Bottom - boundingExtent.Top, hMemDC, 0, 0, &HCC0020)
             AeroAPIs.SelectObject(hMemDC, hOldFont)
             AeroAPIs.SelectObject(hMemDC, hOldBitmap)
-            AeroAPIs.DeleteDC(hMemDC)
-            AeroAPIs.DeleteObject(hFont)
             AeroAPIs.DeleteObject(hBitmap)
-            Graphics.ReleaseHdc(hdc)
         Catch ex As Exception
 
+        Finally
+            AeroAPIs.DeleteDC(hMemDC)
+            AeroAPIs.DeleteObject(hFont)
+            Graphics.ReleaseHdc(hdc)
         End Try
     End Sub
     Public Shared Sub DrawGlowTextWithTransparenty(ByVal Graphics As Graphics, ByVal Text As String, ByVal Font As Font, ByVal bounds As Rectangle, ByVal ForeColor As Color, ByVal Format As TextFormatFlags, ByVal GlowSize As Integer)
@@ -799,7 +802,7 @@ Public Class HyperAero
         'Get a pointer 
         Dim pvBits As IntPtr = AeroAPIs.CreateDIBSection( _
                     hdc, bmInfo, 0, 0, IntPtr.Zero, 0)
-        AeroAPIs.SelectObject(hMemDC, pvBits)
+        Dim hOldBitmap As IntPtr = AeroAPIs.SelectObject(hMemDC, pvBits)
         ' The current pixels under bounds are copied into the memory bitmap first, so the themed
         ' text is composed over what is already painted.
         AeroAPIs.BitBlt(hMemDC, 0, 0, bounds.Width, bounds.Height, hdc, bounds.Left, bounds.Top, &HEE0086)
@@ -824,10 +827,12 @@ Public Class HyperAero
         If hDirtyRgn.ToInt32 = 0 Then
             AeroAPIs.SelectObject(hdc, hAlphaRgn)
             AeroAPIs.BitBlt(hdc, bounds.Left, bounds.Top, bounds.Width, bounds.Height, hMemDC, 0, 0, &HCC0020)
-            AeroAPIs.DeleteObject(hAlphaRgn)
         End If
+        AeroAPIs.DeleteObject(hAlphaRgn)
+        HRegn.Dispose()
 
-        AeroAPIs.SelectObject(hdc, hOldFont)
+        AeroAPIs.SelectObject(hMemDC, hOldFont)
+        AeroAPIs.SelectObject(hMemDC, hOldBitmap)
         AeroAPIs.DeleteObject(hFont)
         AeroAPIs.DeleteObject(pvBits)
         AeroAPIs.DeleteDC(hMemDC)
@@ -1044,7 +1049,9 @@ Public Class HyperAero
                 If TextRenderMode = RenderMode.ParentWithClearPainting Then
                     e.Graphics.SetClip(rc)
                     e.Graphics.Clear(ParentControl.BackColor)
-                    e.Graphics.SetClip(ParentControl.CreateGraphics)
+                    Using ParentGraphics As Graphics = ParentControl.CreateGraphics
+                        e.Graphics.SetClip(ParentGraphics)
+                    End Using
                 End If
                 DrawGlowTextWithTransparenty(e.Graphics, lbl.Text, lbl.Font, rc, lbl.ForeColor, Flags, GlowValue)
             Next
@@ -1878,7 +1885,7 @@ Public Class HyperAero
                 ' isstart is set by the first tendf tick, so tendf is started only once while the
                 ' slide goes on.
                 If Not isstart Then tendf.Enabled = True
-                If Me.Top = My.Computer.Screen.Bounds.Height - 2 Then
+                If Me.Top >= My.Computer.Screen.Bounds.Height - 2 Then
                     tend.Enabled = False
                     Return
                 End If
@@ -2346,20 +2353,22 @@ Public Class HyperAero
     End Sub
     ''' <summary>
     ''' With CenterScreen, Top centers the form on the primary screen: a 768 px screen and a 300 px
-    ''' form give 234. CenterParent needs ParentForm to be set. Other start positions leave RealTop
-    ''' unchanged.
+    ''' form give 234. CenterParent centers on ParentForm, or on Owner for a top-level form; with
+    ''' neither, and with other start positions, RealTop is left unchanged.
     ''' </summary>
     Public Sub UpdateRealTop()
         If StartPosition = FormStartPosition.CenterScreen Then _
             RealTop = My.Computer.Screen.Bounds.Height / 2 - Me.Height / 2
-        If StartPosition = FormStartPosition.CenterParent Then _
-            RealTop = ParentForm.Top + ParentForm.Height / 2 - Me.Height / 2
+        Dim CenterForm As Form = If(ParentForm, Owner)
+        If StartPosition = FormStartPosition.CenterParent AndAlso CenterForm IsNot Nothing Then _
+            RealTop = CenterForm.Top + CenterForm.Height / 2 - Me.Height / 2
     End Sub
     Private Sub BG_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BG.DoWork
         ' Any failing statement in this handler is skipped, so a failed reset does not surface.
+        ' The reset itself runs on the form's thread.
         On Error Resume Next
         System.Threading.Thread.Sleep(300)
-        ResetAeroBackground()
+        Invoke(New MethodInvoker(AddressOf ResetAeroBackground))
     End Sub
 #End Region
 #Region " Back Ground And Background Paint "

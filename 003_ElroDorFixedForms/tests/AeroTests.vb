@@ -24,7 +24,9 @@ Public Class AeroTests
         Using Form As New TestForm With {.StartAnimationMode = HyperAero.AnimationMode.None}
             Form.Show()
             Form.AeroMargins = New AeroAPIs.MARGINS With {.Left = 1, .Right = 2, .Top = 3, .Bottom = 4}
+            Form.ResetThread = Nothing
             Assert.True(Pump.Until(Function() Margins(Form).All(Function(m) m = -1)))
+            Assert.Same(Threading.Thread.CurrentThread, Form.ResetThread)
         End Using
     End Sub
 

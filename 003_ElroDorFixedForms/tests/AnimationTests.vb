@@ -41,6 +41,22 @@ Public Class AnimationTests
         End Using
     End Sub
 
+    <Fact>
+    Sub CenterParentCentresTheFormOnItsOwner()
+        ' A top-level form with no owner keeps its RealTop.
+        Using Form As New HyperAero With {.StartPosition = FormStartPosition.CenterParent, .StartAnimationMode = HyperAero.AnimationMode.None}
+            Dim RealTop = Form.RealTop
+            ShowAndWait(Form)
+            Assert.Equal(RealTop, Form.Top)
+        End Using
+        Using Owner As New Form With {.Height = 600}, Form As New HyperAero With {.StartPosition = FormStartPosition.CenterParent, .StartAnimationMode = HyperAero.AnimationMode.None}
+            Owner.Show()
+            Form.Owner = Owner
+            ShowAndWait(Form)
+            Assert.Equal(CInt(Owner.Top + Owner.Height / 2 - Form.Height / 2), Form.Top)
+        End Using
+    End Sub
+
     <Theory>
     <InlineData(HyperAero.AnimationMode.Fade)>
     <InlineData(HyperAero.AnimationMode.Slide)>
@@ -57,13 +73,18 @@ Public Class AnimationTests
         Assert.Equal(1.0, Form.Opacity, 2)
 
         Cancel = False
-        Dim StartTop = Form.Top
+        Dim StartTop = Form.Top, MaxTop = Form.Top
         Dim Played = False
-        AddHandler Form.Move, Sub(s, e) Played = True
+        AddHandler Form.Move, Sub(s, e)
+                                  Played = True
+                                  MaxTop = Math.Max(MaxTop, Form.Top)
+                              End Sub
         AddHandler Form.FormClosed, Sub(s, e) Played = Played Or Form.Opacity < 1
         Form.Close()
         Assert.True(Pump.Until(Function() Form.IsDisposed))
         Assert.True(Played)
+        ' A slide stops at the foot of the screen, even while the fade goes on.
+        Assert.True(MaxTop < My.Computer.Screen.Bounds.Height - 2 + 40, MaxTop.ToString)
         Assert.Equal(1, RealClosings)
     End Sub
 

@@ -72,11 +72,13 @@ Public Class BehaviourTests
     Sub PaintNonClientAreaIsRaisedWithAGraphicsAfterThePaint()
         Using Form As New TestForm
             Form.ShowAndWait()
-            Dim Painted As Graphics = Nothing
-            AddHandler Form.PaintNonClientArea, Sub(s, e) Painted = e.Graphics
+            Dim Painted = False
+            AddHandler Form.PaintNonClientArea, Sub(s, e)
+                                                    e.Graphics.FillRectangle(Brushes.Red, 0, 0, 10, 10)
+                                                    Painted = True
+                                                End Sub
             Form.Invalidate()
-            Assert.True(Pump.Until(Function() Painted IsNot Nothing))
-            Painted.FillRectangle(Brushes.Red, 0, 0, 10, 10)
+            Assert.True(Pump.Until(Function() Painted))
         End Using
     End Sub
 

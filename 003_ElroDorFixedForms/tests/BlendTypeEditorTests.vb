@@ -64,6 +64,19 @@ Public Class BlendTypeEditorTests
     End Sub
 
     <Fact>
+    Sub PaintValueDrawsTheBlendAndLeavesAnUnsetOneWhite()
+        Dim Bounds As New Rectangle(0, 0, 40, 10), Editor As New BlendTypeEditor
+        Using Swatch As New Bitmap(40, 10), g = Graphics.FromImage(Swatch)
+            Editor.PaintValue(New PaintValueEventArgs(Nothing, New GradientBlend({Color.Red, Color.Blue}, {0, 1}), g, Bounds))
+            Assert.True(Swatch.GetPixel(0, 5).R > 200 AndAlso Swatch.GetPixel(39, 5).B > 200)
+            For Each Unset In {Nothing, New GradientBlend}
+                Editor.PaintValue(New PaintValueEventArgs(Nothing, Unset, g, Bounds))
+                Assert.Equal(Color.White.ToArgb, Swatch.GetPixel(0, 5).ToArgb)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Sub EditValueReturnsTheOldBlendWhenNothingChanged()
         Using Form As New HyperAero
             Dim Old = Form.BackgroundGradient

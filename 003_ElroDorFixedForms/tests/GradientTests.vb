@@ -80,6 +80,16 @@ Public Class GradientTests
     End Sub
 
     <Fact>
+    Sub TheDesignerKeepsAGradientModeOrAngleSetAwayFromTheStart()
+        Dim Options As New GradientOptions
+        Dim Properties = ComponentModel.TypeDescriptor.GetProperties(Options)
+        Assert.False(Properties("GradientMode").ShouldSerializeValue(Options) OrElse Properties("GradientAngel").ShouldSerializeValue(Options))
+        Options.GradientMode = LinearGradientMode.Vertical
+        Options.GradientAngel = 90
+        Assert.True(Properties("GradientMode").ShouldSerializeValue(Options) AndAlso Properties("GradientAngel").ShouldSerializeValue(Options))
+    End Sub
+
+    <Fact>
     Sub DrawGradientRadialAndItsGreyBlendWhenNotEnabled()
         Using Radial = Drawn(New GradientOptions With {.Enabled = True, .GradientType = GradientType.Radial})
             Assert.True(Near(Color.Red, Radial.GetPixel(1, 1)))

@@ -20,6 +20,16 @@ Public Class TestForm
         Return m
     End Function
 
+    ''' <summary>
+    ''' The thread that last reset the glass.
+    ''' </summary>
+    Public ResetThread As Threading.Thread
+
+    Public Overrides Sub ResetAeroBackground()
+        ResetThread = Threading.Thread.CurrentThread
+        MyBase.ResetAeroBackground()
+    End Sub
+
     Public Shared Sub Press(ByVal Control As Control)
         GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
             Invoke(Control, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
