@@ -84,7 +84,7 @@ Public Class AnimationTests
         Assert.True(Pump.Until(Function() Form.IsDisposed))
         Assert.True(Played)
         ' A slide stops at the foot of the screen, even while the fade goes on.
-        Assert.True(MaxTop < My.Computer.Screen.Bounds.Height - 2 + 40, MaxTop.ToString)
+        Assert.True(MaxTop < My.Computer.Screen.Bounds.Height - 2 + Form.SpeedOfSlide2, MaxTop.ToString)
         Assert.Equal(1, RealClosings)
     End Sub
 
