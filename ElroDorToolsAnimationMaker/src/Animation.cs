@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Drawing.Imaging;
-using System.Runtime.CompilerServices;
 using System.Threading;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
@@ -23,41 +22,38 @@ namespace ElroDor.Tools.AnimationMaker
 			PlayAnimationWithAnyValue = false;
 		}
 
-		internal static void AccessValue<T>(AnimationArgument<T> PA, T Value)
+		internal static void AccessValue<T>(AnimationArgument<T> Argument, T Value)
 		{
 			checked
 			{
 				// Setting a property of a control from a thread other than its creator must go
 				// through Invoke, so the call re-enters this method on the UI thread and returns;
 				// the set then happens there.
-				if (PA.Member.ParentClass is Control && Conversions.ToBoolean(NewLateBinding.LateGet(PA.Member.ParentClass, null, "InvokeRequired", new object[0], null, null, null)))
+				if (Argument.Member.ParentClass is Control && Conversions.ToBoolean(NewLateBinding.LateGet(Argument.Member.ParentClass, null, "InvokeRequired", new object[0], null, null, null)))
 				{
-					Animation.AccessValueDelegate<T> method = new Animation.AccessValueDelegate<T>(AccessValue<T>);
-					((Control)PA.Member.ParentClass).Invoke(method, new object[]
+					((Control)Argument.Member.ParentClass).Invoke(new AccessValueDelegate<T>(AccessValue), new object[]
 					{
-						PA,
+						Argument,
 						Value
 					});
 					return;
 				}
 				try
 				{
-					Interaction.CallByName(PA.Member.ParentClass, PA.Member.MemberName, CallType.Set, new object[]
+					Interaction.CallByName(Argument.Member.ParentClass, Argument.Member.MemberName, CallType.Set, new object[]
 					{
 						Value
 					});
 				}
 				catch (ArgumentException ex)
 				{
-					ProjectData.SetProjectError(ex);
 					// Only this one ArgumentException message is treated as passing and the set is
 					// retried with the same value; any other ArgumentException is rethrown.
-					if (Operators.CompareString(ex.Message, "Destination array was not long enough. Check destIndex and length, and the array's lower bounds.", false) != 0)
+					if (ex.Message != "Destination array was not long enough. Check destIndex and length, and the array's lower bounds.")
 					{
 						throw ex;
 					}
-					Animation.AccessValue<T>(PA, Value);
-					ProjectData.ClearProjectError();
+					AccessValue(Argument, Value);
 				}
 			}
 		}
@@ -75,8 +71,7 @@ namespace ElroDor.Tools.AnimationMaker
 				// a real animation.
 				if (member.Value == ToValue || member.Value - ToValue == 0)
 				{
-					int count = Duration;
-					for (int i = 0; i <= count; i++)
+					for (int i = 0; i <= Duration; i++)
 					{
 						Thread.Sleep(1);
 						Application.DoEvents();
@@ -106,15 +101,12 @@ namespace ElroDor.Tools.AnimationMaker
 				animationArgument.ToValue = ToValue;
 				// The first value written is one step past the start; the loop stops once it would
 				// pass ToValue.
-				int start = member.Value + step;
-				int limit = ToValue;
-				int increment = step;
 				int value;
-				for (value = start; (increment < 0) ? (value >= limit) : (value <= limit); value += increment)
+				for (value = member.Value + step; (step < 0) ? (value >= ToValue) : (value <= ToValue); value += step)
 				{
 					// This is the signed distance ToValue minus the current value: positive when
 					// counting up, negative when counting down.
-					int remaining = (member.Value < ToValue) ? ((member.Value < ToValue) ? (ToValue - member.Value) : (member.Value - ToValue)) : ((member.Value < ToValue) ? checked((ToValue - member.Value) * -1) : checked((member.Value - ToValue) * -1));
+					int remaining = (member.Value < ToValue) ? ((member.Value < ToValue) ? (ToValue - member.Value) : (member.Value - ToValue)) : ((member.Value < ToValue) ? ((ToValue - member.Value) * -1) : ((member.Value - ToValue) * -1));
 					bool overshoot;
 					if (step < 0)
 					{
@@ -142,7 +134,7 @@ namespace ElroDor.Tools.AnimationMaker
 						this.IntegerAnimation(ParentClass, MemberName, ToValue, Duration - elapsed, EachTimeChange);
 						return;
 					}
-					Animation.AccessValue<int>(animationArgument, value);
+					AccessValue(animationArgument, value);
 					Application.DoEvents();
 					// Elapsed time is counted from the planned intervals and not from a clock; it
 					// sets the remaining Duration on a restart.
@@ -151,7 +143,7 @@ namespace ElroDor.Tools.AnimationMaker
 				}
 				// When the distance is not a whole number of steps, the loop ends one step short
 				// and the last write takes the value straight to ToValue.
-				if (value - increment != ToValue)
+				if (value - step != ToValue)
 				{
 					member.Value = ToValue;
 				}
@@ -160,10 +152,9 @@ namespace ElroDor.Tools.AnimationMaker
 
 		public Timer BackgroundIntegerAnimation(object ParentClass, string MemberName, int ToValue, int Duration, int EachTimeChange = 1, Timer ReturnTimer = null)
 		{
-			StringMember<int> stringMember = new StringMember<int>();
-			stringMember.MemberName = MemberName;
-			stringMember.ParentClass = ParentClass;
-			StringMember<int> Member = stringMember;
+			StringMember<int> Member = new StringMember<int>();
+			Member.MemberName = MemberName;
+			Member.ParentClass = ParentClass;
 			checked
 			{
 				// When the value is already at the target, a new Timer is returned that was never
@@ -268,14 +259,12 @@ namespace ElroDor.Tools.AnimationMaker
 			{
 				image = (Image)Interaction.CallByName(ParentClass, MemberName, CallType.Get, new object[0]);
 			}
-			catch (InvalidCastException ex)
+			catch (InvalidCastException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new InvalidCastException("The type of member (It got from MemberName) must be a  Image.");
 			}
-			catch (MissingMemberException ex)
+			catch (MissingMemberException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new MissingMemberException(ParentClass.GetType().Name, MemberName);
 			}
 			Thread thread = new Thread(delegate (object state)
@@ -316,10 +305,10 @@ namespace ElroDor.Tools.AnimationMaker
 		/// current alpha. With EachStep 0.05, alpha climbs 0, 0.05, and so on to about 1, giving
 		/// roughly 20 frames.
 		/// </summary>
-		private void FadeImage(ImageArgument AG)
+		private void FadeImage(ImageArgument Argument)
 		{
 			float alpha = 0f;
-			Bitmap target = new Bitmap(AG.ToValue);
+			Bitmap target = new Bitmap(Argument.ToValue);
 			List<Image> loadedFrames = new List<Image>();
 			bool fadeIn = true;
 			Bitmap frame;
@@ -330,7 +319,7 @@ namespace ElroDor.Tools.AnimationMaker
 				// The frame is cloned from the member's current value, so each pass draws over the
 				// frame written on the previous pass.
 				// A member that holds no image yet fades in from a clear frame of the target's size.
-				frame = (AG.Member.Value == null) ? new Bitmap(target.Width, target.Height) : (Bitmap)AG.Member.Value.Clone();
+				frame = (Argument.Member.Value == null) ? new Bitmap(target.Width, target.Height) : (Bitmap)Argument.Member.Value.Clone();
 				graphics = Graphics.FromImage(frame);
 				// The identity matrix with alpha in the fourth row scales only the opacity of the
 				// drawn target image.
@@ -384,21 +373,21 @@ namespace ElroDor.Tools.AnimationMaker
 				graphics.Dispose();
 				if (fadeIn)
 				{
-					alpha = checked((float)((double)alpha + (double)AG.EachStep));
+					alpha += Argument.EachStep;
 				}
 				else
 				{
-					alpha = checked((float)((double)alpha - (double)AG.EachStep));
+					alpha -= Argument.EachStep;
 				}
 				// With LoadFramesFirst, the frames are kept in the list and the member is left
 				// unchanged; they are exposed through frames afterwards.
-				if (AG.LoadFramesFirst)
+				if (Argument.LoadFramesFirst)
 				{
 					loadedFrames.Add(frame);
 				}
 				else
 				{
-					AG.Member.Value = frame;
+					Argument.Member.Value = frame;
 				}
 				// The loop ends when alpha leaves the 0 to 1 range; the frame made at that alpha
 				// has already been stored or shown.
@@ -412,14 +401,14 @@ namespace ElroDor.Tools.AnimationMaker
 				}
 			}
 			target.Dispose();
-			if (AG.LoadFramesFirst)
+			if (Argument.LoadFramesFirst)
 			{
 				this.frames = loadedFrames;
 				return;
 			}
 			// The exact target is assigned last, so the member ends on ToValue and not on the
 			// final blended frame.
-			AG.Member.Value = AG.ToValue;
+			Argument.Member.Value = Argument.ToValue;
 		}
 
 		public void DoubleAnimation(object ParentClass, string MemberName, double ToValue, int Duration, double EachStep = 0.001, int CheckPlayingAttention = 4)
@@ -429,22 +418,19 @@ namespace ElroDor.Tools.AnimationMaker
 			{
 				current = Conversions.ToDouble(Interaction.CallByName(ParentClass, MemberName, CallType.Get, new object[0]));
 			}
-			catch (InvalidCastException ex)
+			catch (InvalidCastException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new InvalidCastException("The type of member (It got from MemberName) must be a  Double.");
 			}
-			catch (MissingMemberException ex)
+			catch (MissingMemberException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new MissingMemberException(ParentClass.GetType().Name, MemberName);
 			}
 			checked
 			{
 				if (Operators.ConditionalCompareObjectEqual(Interaction.CallByName(ParentClass, MemberName, CallType.Get, new object[0]), ToValue, false))
 				{
-					int count = Duration;
-					for (int i = 0; i <= count; i++)
+					for (int i = 0; i <= Duration; i++)
 					{
 						Thread.Sleep(1);
 						Application.DoEvents();
@@ -473,28 +459,25 @@ namespace ElroDor.Tools.AnimationMaker
 				};
 				animationArgument.Duration = Duration;
 				animationArgument.ToValue = ToValue;
-				double start = startValue + step;
-				double limit = ToValue;
-				double increment = step;
 				double value;
-				for (value = start; (increment < 0.0) ? (value >= limit) : (value <= limit); value += increment)
+				for (value = startValue + step; (step < 0.0) ? (value >= ToValue) : (value <= ToValue); value += step)
 				{
 					// Both values are compared as text rounded to CheckPlayingAttention decimals,
 					// so floating-point drift from repeated addition does not count as an outside
 					// change.
-					if (!PlayAnimationWithAnyValue && Operators.CompareString(Strings.FormatNumber(RuntimeHelpers.GetObjectValue(Interaction.CallByName(ParentClass, MemberName, CallType.Get, new object[0])), CheckPlayingAttention, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault), Strings.FormatNumber(value - step, CheckPlayingAttention, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault), false) != 0)
+					if (!PlayAnimationWithAnyValue && Strings.FormatNumber(Interaction.CallByName(ParentClass, MemberName, CallType.Get, new object[0]), CheckPlayingAttention, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault) != Strings.FormatNumber(value - step, CheckPlayingAttention, TriState.UseDefault, TriState.UseDefault, TriState.UseDefault))
 					{
 						this.DoubleAnimation(ParentClass, MemberName, ToValue, (int)Math.Round(Duration - elapsed), EachStep, CheckPlayingAttention);
 						return;
 					}
-					Animation.AccessValue<double>(animationArgument, value);
+					AccessValue(animationArgument, value);
 					Application.DoEvents();
 					elapsed += interval;
 					Thread.Sleep((int)Math.Round(interval));
 				}
 				// Repeated addition of a double can stop just short of ToValue, so the exact
 				// target is written at the end.
-				Animation.AccessValue<double>(animationArgument, ToValue);
+				AccessValue(animationArgument, ToValue);
 			}
 		}
 
@@ -508,25 +491,21 @@ namespace ElroDor.Tools.AnimationMaker
 			try
 			{
 				object value = Interaction.CallByName(ParentClass, MemberName, CallType.Get, new object[0]);
-				Color currentColor;
 				if (value == null)
 				{
-					currentColor = default(Color);
+					color = default(Color);
 				}
 				else
 				{
-					currentColor = (Color)value;
+					color = (Color)value;
 				}
-				color = currentColor;
 			}
-			catch (InvalidCastException ex)
+			catch (InvalidCastException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new InvalidCastException("The type of member (It got from MemberName) must be a  Color.");
 			}
-			catch (MissingMemberException ex)
+			catch (MissingMemberException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new MissingMemberException(ParentClass.GetType().Name, MemberName);
 			}
 			object startValue = Interaction.CallByName(ParentClass, MemberName, CallType.Get, new object[0]);
@@ -543,11 +522,11 @@ namespace ElroDor.Tools.AnimationMaker
 			{
 				return new List<Thread>();
 			}
-			ChangingColor cco = new ChangingColor();
-			cco.ParentClass = ParentClass;
-			cco.MemberName = MemberName;
+			ChangingColor changingColor = new ChangingColor();
+			changingColor.ParentClass = ParentClass;
+			changingColor.MemberName = MemberName;
 			ColorArgument colorArgument = new ColorArgument();
-			colorArgument.Cco = cco;
+			colorArgument.Cco = changingColor;
 			colorArgument.Duration = Duration;
 			colorArgument.ToValue = ToValue;
 			colorArgument.EachTimeChange = EachTimeChange;
@@ -561,8 +540,7 @@ namespace ElroDor.Tools.AnimationMaker
 			blueThread.Start(colorArgument);
 			checked
 			{
-				int count = Duration;
-				for (int i = 0; i <= count; i++)
+				for (int i = 0; i <= Duration; i++)
 				{
 					Application.DoEvents();
 					Thread.Sleep(1);
@@ -631,25 +609,25 @@ namespace ElroDor.Tools.AnimationMaker
 		private void Blue(object e)
 		{
 			ColorArgument colorArgument = (ColorArgument)e;
-			this.IntegerAnimation(colorArgument.Cco, "B", (int)colorArgument.ToValue.B, colorArgument.Duration, colorArgument.EachTimeChange);
+			this.IntegerAnimation(colorArgument.Cco, "B", colorArgument.ToValue.B, colorArgument.Duration, colorArgument.EachTimeChange);
 		}
 
 		private void Green(object e)
 		{
 			ColorArgument colorArgument = (ColorArgument)e;
-			this.IntegerAnimation(colorArgument.Cco, "G", (int)colorArgument.ToValue.G, colorArgument.Duration, colorArgument.EachTimeChange);
+			this.IntegerAnimation(colorArgument.Cco, "G", colorArgument.ToValue.G, colorArgument.Duration, colorArgument.EachTimeChange);
 		}
 
 		private void Red(object e)
 		{
 			ColorArgument colorArgument = (ColorArgument)e;
-			this.IntegerAnimation(colorArgument.Cco, "R", (int)colorArgument.ToValue.R, colorArgument.Duration, colorArgument.EachTimeChange);
+			this.IntegerAnimation(colorArgument.Cco, "R", colorArgument.ToValue.R, colorArgument.Duration, colorArgument.EachTimeChange);
 		}
 
 		private void Alpha(object e)
 		{
 			ColorArgument colorArgument = (ColorArgument)e;
-			this.IntegerAnimation(colorArgument.Cco, "A", (int)colorArgument.ToValue.A, colorArgument.Duration, colorArgument.EachTimeChange);
+			this.IntegerAnimation(colorArgument.Cco, "A", colorArgument.ToValue.A, colorArgument.Duration, colorArgument.EachTimeChange);
 		}
 
 		/// <summary>
@@ -662,25 +640,21 @@ namespace ElroDor.Tools.AnimationMaker
 			try
 			{
 				object value = Interaction.CallByName(ParentClass, MemberName, CallType.Get, new object[0]);
-				Point currentPoint;
 				if (value == null)
 				{
-					currentPoint = default(Point);
+					point = default(Point);
 				}
 				else
 				{
-					currentPoint = (Point)value;
+					point = (Point)value;
 				}
-				point = currentPoint;
 			}
-			catch (InvalidCastException ex)
+			catch (InvalidCastException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new InvalidCastException("The type of member (It got from MemberName) must be a  Point.");
 			}
-			catch (MissingMemberException ex)
+			catch (MissingMemberException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new MissingMemberException(ParentClass.GetType().Name, MemberName);
 			}
 			// The value is read again after the type check and used as the start point.
@@ -698,8 +672,7 @@ namespace ElroDor.Tools.AnimationMaker
 			{
 				if (startPoint == ToValue)
 				{
-					int count = Duration;
-					for (int i = 0; i <= count; i++)
+					for (int i = 0; i <= Duration; i++)
 					{
 						Thread.Sleep(1);
 						Application.DoEvents();
@@ -727,9 +700,9 @@ namespace ElroDor.Tools.AnimationMaker
 			}
 		}
 
-		private void X(PointArgument PA)
+		private void X(PointArgument Argument)
 		{
-			object value = Interaction.CallByName(PA.Member.ParentClass, PA.Member.MemberName, CallType.Get, new object[0]);
+			object value = Interaction.CallByName(Argument.Member.ParentClass, Argument.Member.MemberName, CallType.Get, new object[0]);
 			Point point;
 			if (value == null)
 			{
@@ -739,41 +712,36 @@ namespace ElroDor.Tools.AnimationMaker
 			{
 				point = (Point)value;
 			}
-			Point ParentClass = point;
-			this.XPointAnimation(ref ParentClass, PA.ToValue.X, PA.Duration, PA);
+			this.XPointAnimation(ref point, Argument.ToValue.X, Argument.Duration, Argument);
 		}
 
-		private void XPointAnimation(ref Point ParentClass, int ToValue, int Duration, PointArgument PA)
+		private void XPointAnimation(ref Point LocalPoint, int ToValue, int Duration, PointArgument Argument)
 		{
 			int current;
 			try
 			{
-				current = ParentClass.X;
+				current = LocalPoint.X;
 			}
-			catch (InvalidCastException ex)
+			catch (InvalidCastException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new InvalidCastException("The type of member (It got from MemberName) must be a  Integer.");
 			}
-			catch (MissingMemberException ex)
+			catch (MissingMemberException)
 			{
-				ProjectData.SetProjectError(ex);
-				throw new MissingMemberException(ParentClass.GetType().Name, "X");
+				throw new MissingMemberException(LocalPoint.GetType().Name, "X");
 			}
 			checked
 			{
-				if (ParentClass.X == ToValue)
+				if (LocalPoint.X == ToValue)
 				{
-					int first = 0;
-					int count = Duration;
-					for (int i = first; i <= count; i++)
+					for (int i = 0; i <= Duration; i++)
 					{
 						Thread.Sleep(1);
 						Application.DoEvents();
 					}
 					return;
 				}
-				int x = ParentClass.X;
+				int x = LocalPoint.X;
 				// Each axis moves 1 unit per step. Moving 200 units in 1000 ms sleeps 5 ms per
 				// step.
 				int interval = (int)Math.Round((double)Duration / (double)((x < ToValue) ? (ToValue - x) : (x - ToValue)));
@@ -782,24 +750,22 @@ namespace ElroDor.Tools.AnimationMaker
 					interval = 0;
 				}
 				int elapsed = 0;
-				int start = x + ((x < ToValue) ? 1 : -1);
-				int limit = ToValue;
 				int increment = (x < ToValue) ? 1 : -1;
 				int position;
-				for (position = start; (increment < 0) ? (position >= limit) : (position <= limit); position += increment)
+				for (position = x + increment; (increment < 0) ? (position >= ToValue) : (position <= ToValue); position += increment)
 				{
 					if (!PlayAnimationWithAnyValue)
 					{
-						// ParentClass is a local copy of the point, so this check compares against
+						// LocalPoint is a local copy of the point, so this check compares against
 						// the last value this loop wrote.
-						if (ParentClass.X != position - ((x < ToValue) ? 1 : -1))
+						if (LocalPoint.X != position - ((x < ToValue) ? 1 : -1))
 						{
-							this.XPointAnimation(ref ParentClass, ToValue, Duration - elapsed, PA);
+							this.XPointAnimation(ref LocalPoint, ToValue, Duration - elapsed, Argument);
 							return;
 						}
 					}
-					ParentClass.X = position;
-					this.AccessControl(PA, new Point(position, Conversions.ToInteger(NewLateBinding.LateGet(Interaction.CallByName(PA.Member.ParentClass, PA.Member.MemberName, CallType.Get, new object[0]), null, "Y", new object[0], null, null, null))));
+					LocalPoint.X = position;
+					this.AccessControl(Argument, new Point(position, Conversions.ToInteger(NewLateBinding.LateGet(Interaction.CallByName(Argument.Member.ParentClass, Argument.Member.MemberName, CallType.Get, new object[0]), null, "Y", new object[0], null, null, null))));
 					Application.DoEvents();
 					elapsed += interval;
 					Thread.Sleep(interval);
@@ -807,9 +773,9 @@ namespace ElroDor.Tools.AnimationMaker
 			}
 		}
 
-		private void Y(PointArgument PA)
+		private void Y(PointArgument Argument)
 		{
-			object value = Interaction.CallByName(PA.Member.ParentClass, PA.Member.MemberName, CallType.Get, new object[0]);
+			object value = Interaction.CallByName(Argument.Member.ParentClass, Argument.Member.MemberName, CallType.Get, new object[0]);
 			Point point;
 			if (value == null)
 			{
@@ -819,65 +785,56 @@ namespace ElroDor.Tools.AnimationMaker
 			{
 				point = (Point)value;
 			}
-			Point ParentClass = point;
-			this.YPointAnimation(ref ParentClass, PA.ToValue.Y, PA.Duration, PA);
+			this.YPointAnimation(ref point, Argument.ToValue.Y, Argument.Duration, Argument);
 		}
 
-		private void YPointAnimation(ref Point ParentClass, int ToValue, int Duration, PointArgument PA)
+		private void YPointAnimation(ref Point LocalPoint, int ToValue, int Duration, PointArgument Argument)
 		{
 			int current;
 			try
 			{
-				current = ParentClass.Y;
+				current = LocalPoint.Y;
 			}
-			catch (InvalidCastException ex)
+			catch (InvalidCastException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new InvalidCastException("The type of member (It got from MemberName) must be a  Integer.");
 			}
-			catch (MissingMemberException ex)
+			catch (MissingMemberException)
 			{
-				ProjectData.SetProjectError(ex);
-				throw new MissingMemberException(ParentClass.GetType().Name, "Y");
+				throw new MissingMemberException(LocalPoint.GetType().Name, "Y");
 			}
 			checked
 			{
-				if (ParentClass.Y == ToValue)
+				if (LocalPoint.Y == ToValue)
 				{
-					int first = 0;
-					int count = Duration;
-					for (int i = first; i <= count; i++)
+					for (int i = 0; i <= Duration; i++)
 					{
 						Thread.Sleep(1);
 						Application.DoEvents();
 					}
 					return;
 				}
-				int y = ParentClass.Y;
+				int y = LocalPoint.Y;
 				int interval = (int)Math.Round((double)Duration / (double)((y < ToValue) ? (ToValue - y) : (y - ToValue)));
 				if (interval < 0)
 				{
 					interval = 0;
 				}
 				int elapsed = 0;
-				int start = y + ((y < ToValue) ? 1 : -1);
-				int limit = ToValue;
 				int increment = (y < ToValue) ? 1 : -1;
 				int position;
-				for (position = start; (increment < 0) ? (position >= limit) : (position <= limit); position += increment)
+				for (position = y + increment; (increment < 0) ? (position >= ToValue) : (position <= ToValue); position += increment)
 				{
 					if (!PlayAnimationWithAnyValue)
 					{
-						if (ParentClass.Y != position - ((y < ToValue) ? 1 : -1))
+						if (LocalPoint.Y != position - ((y < ToValue) ? 1 : -1))
 						{
-							this.YPointAnimation(ref ParentClass, ToValue, Duration - elapsed, PA);
+							this.YPointAnimation(ref LocalPoint, ToValue, Duration - elapsed, Argument);
 							return;
 						}
 					}
-					ParentClass.Y = position;
-					// Late-bound member lookup in Visual Basic ignores case, so "x" resolves to
-					// the X property.
-					this.AccessControl(PA, new Point(Conversions.ToInteger(NewLateBinding.LateGet(Interaction.CallByName(PA.Member.ParentClass, PA.Member.MemberName, CallType.Get, new object[0]), null, "x", new object[0], null, null, null)), position));
+					LocalPoint.Y = position;
+					this.AccessControl(Argument, new Point(Conversions.ToInteger(NewLateBinding.LateGet(Interaction.CallByName(Argument.Member.ParentClass, Argument.Member.MemberName, CallType.Get, new object[0]), null, "X", new object[0], null, null, null)), position));
 					Application.DoEvents();
 					elapsed += interval;
 					Thread.Sleep(interval);
@@ -889,19 +846,19 @@ namespace ElroDor.Tools.AnimationMaker
 		/// Marshals the Point write onto the control's UI thread when needed, then sets the member
 		/// by name.
 		/// </summary>
-		private void AccessControl(PointArgument PA, Point Value)
+		private void AccessControl(PointArgument Argument, Point Value)
 		{
-			if (PA.Member.ParentClass is Control && Conversions.ToBoolean(NewLateBinding.LateGet(PA.Member.ParentClass, null, "InvokeRequired", new object[0], null, null, null)))
+			if (Argument.Member.ParentClass is Control && Conversions.ToBoolean(NewLateBinding.LateGet(Argument.Member.ParentClass, null, "InvokeRequired", new object[0], null, null, null)))
 			{
 				Animation.PointAccess method = new Animation.PointAccess(this.AccessControl);
-				((Control)PA.Member.ParentClass).Invoke(method, new object[]
+				((Control)Argument.Member.ParentClass).Invoke(method, new object[]
 				{
-					PA,
+					Argument,
 					Value
 				});
 				return;
 			}
-			Interaction.CallByName(PA.Member.ParentClass, PA.Member.MemberName, CallType.Set, new object[]
+			Interaction.CallByName(Argument.Member.ParentClass, Argument.Member.MemberName, CallType.Set, new object[]
 			{
 				Value
 			});
@@ -929,14 +886,12 @@ namespace ElroDor.Tools.AnimationMaker
 				}
 				size = currentSize;
 			}
-			catch (InvalidCastException ex)
+			catch (InvalidCastException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new InvalidCastException("The type of member (It got from MemberName) must be a  Size.");
 			}
-			catch (MissingMemberException ex)
+			catch (MissingMemberException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new MissingMemberException(ParentClass.GetType().Name, MemberName);
 			}
 			object startValue = Interaction.CallByName(ParentClass, MemberName, CallType.Get, new object[0]);
@@ -976,8 +931,7 @@ namespace ElroDor.Tools.AnimationMaker
 			widthThread.Start(sizeArgument);
 			checked
 			{
-				int count = Duration;
-				for (int i = 0; i <= count; i++)
+				for (int i = 0; i <= Duration; i++)
 				{
 					Application.DoEvents();
 					Thread.Sleep(1);
@@ -988,26 +942,24 @@ namespace ElroDor.Tools.AnimationMaker
 		/// <summary>
 		/// Animates the "Width" member of the SizeMember, 1 unit per step.
 		/// </summary>
-		private void Width(SizeArgument PA)
+		private void Width(SizeArgument Argument)
 		{
-			this.IntegerAnimation(PA.Member, "Width", PA.ToValue.Width, PA.Duration, 1);
+			this.IntegerAnimation(Argument.Member, "Width", Argument.ToValue.Width, Argument.Duration, 1);
 		}
 
-		private void XSizeAnimation(SizeMember Member, int ToValue, int Duration, SizeArgument PA)
+		private void XSizeAnimation(SizeMember Member, int ToValue, int Duration, SizeArgument Argument)
 		{
 			int width;
 			try
 			{
 				width = Member.Value.Width;
 			}
-			catch (InvalidCastException ex)
+			catch (InvalidCastException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new InvalidCastException("The type of member (It got from MemberName) must be a  Integer.");
 			}
-			catch (MissingMemberException ex)
+			catch (MissingMemberException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new MissingMemberException(Member.Value.GetType().Name, "Width");
 			}
 			checked
@@ -1024,21 +976,19 @@ namespace ElroDor.Tools.AnimationMaker
 					interval = 0;
 				}
 				int elapsed = 0;
-				int start = startWidth + ((startWidth < ToValue) ? 1 : -1);
-				int limit = ToValue;
 				int increment = (startWidth < ToValue) ? 1 : -1;
 				int value;
-				for (value = start; (increment < 0) ? (value >= limit) : (value <= limit); value += increment)
+				for (value = startWidth + increment; (increment < 0) ? (value >= ToValue) : (value <= ToValue); value += increment)
 				{
 					if (!PlayAnimationWithAnyValue)
 					{
 						if (Member.Value.Width != value - ((startWidth < ToValue) ? 1 : -1))
 						{
-							this.XSizeAnimation(Member, ToValue, Duration - elapsed, PA);
+							this.XSizeAnimation(Member, ToValue, Duration - elapsed, Argument);
 							return;
 						}
 					}
-					this.AccessSize(PA, new Size(value, Member.Value.Height));
+					this.AccessSize(Argument, new Size(value, Member.Value.Height));
 					Application.DoEvents();
 					elapsed += interval;
 					Thread.Sleep(interval);
@@ -1046,26 +996,24 @@ namespace ElroDor.Tools.AnimationMaker
 			}
 		}
 
-		private void Height(SizeArgument PA)
+		private void Height(SizeArgument Argument)
 		{
-			this.IntegerAnimation(PA.Member, "Height", PA.ToValue.Height, PA.Duration, 1);
+			this.IntegerAnimation(Argument.Member, "Height", Argument.ToValue.Height, Argument.Duration, 1);
 		}
 
-		private void YSizeAnimation(ref SizeMember Member, int ToValue, int Duration, SizeArgument PA)
+		private void YSizeAnimation(ref SizeMember Member, int ToValue, int Duration, SizeArgument Argument)
 		{
 			int height;
 			try
 			{
 				height = Member.Value.Height;
 			}
-			catch (InvalidCastException ex)
+			catch (InvalidCastException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new InvalidCastException("The type of member (It got from MemberName) must be a  Integer.");
 			}
-			catch (MissingMemberException ex)
+			catch (MissingMemberException)
 			{
-				ProjectData.SetProjectError(ex);
 				throw new MissingMemberException(Member.Value.GetType().Name, "Height");
 			}
 			checked
@@ -1081,21 +1029,19 @@ namespace ElroDor.Tools.AnimationMaker
 					interval = 0;
 				}
 				int elapsed = 0;
-				int start = startHeight + ((startHeight < ToValue) ? 1 : -1);
-				int limit = ToValue;
 				int increment = (startHeight < ToValue) ? 1 : -1;
 				int value;
-				for (value = start; (increment < 0) ? (value >= limit) : (value <= limit); value += increment)
+				for (value = startHeight + increment; (increment < 0) ? (value >= ToValue) : (value <= ToValue); value += increment)
 				{
 					if (!PlayAnimationWithAnyValue)
 					{
 						if (Member.Value.Height != value - ((startHeight < ToValue) ? 1 : -1))
 						{
-							this.YSizeAnimation(ref Member, ToValue, Duration - elapsed, PA);
+							this.YSizeAnimation(ref Member, ToValue, Duration - elapsed, Argument);
 							return;
 						}
 					}
-					this.AccessSize(PA, new Size(Member.Value.Width, value));
+					this.AccessSize(Argument, new Size(Member.Value.Width, value));
 					Application.DoEvents();
 					elapsed += interval;
 					Thread.Sleep(interval);
@@ -1107,25 +1053,25 @@ namespace ElroDor.Tools.AnimationMaker
 		/// Marshals the Size write onto the control's UI thread when needed before assigning it
 		/// through the SizeMember.
 		/// </summary>
-		private void AccessSize(SizeArgument PA, Size Value)
+		private void AccessSize(SizeArgument Argument, Size Value)
 		{
-			if (PA.Member.ParentClass is Control && Conversions.ToBoolean(NewLateBinding.LateGet(PA.Member.ParentClass, null, "InvokeRequired", new object[0], null, null, null)))
+			if (Argument.Member.ParentClass is Control && Conversions.ToBoolean(NewLateBinding.LateGet(Argument.Member.ParentClass, null, "InvokeRequired", new object[0], null, null, null)))
 			{
 				Animation.SizeAccess method = new Animation.SizeAccess(this.AccessSize);
-				((Control)PA.Member.ParentClass).Invoke(method, new object[]
+				((Control)Argument.Member.ParentClass).Invoke(method, new object[]
 				{
-					PA,
+					Argument,
 					Value
 				});
 				return;
 			}
-			PA.Member.Value = Value;
+			Argument.Member.Value = Value;
 		}
 
-		private delegate void AccessValueDelegate<T>(AnimationArgument<T> PA, T Value);
+		private delegate void AccessValueDelegate<T>(AnimationArgument<T> Argument, T Value);
 
-		private delegate void PointAccess(PointArgument PA, Point Value);
+		private delegate void PointAccess(PointArgument Argument, Point Value);
 
-		private delegate void SizeAccess(SizeArgument PA, Size Value);
+		private delegate void SizeAccess(SizeArgument Argument, Size Value);
 	}
 }
