@@ -38,13 +38,11 @@ namespace ElroDor.Tools.Common
             {
                 return false;
             }
-            int loopTo = OriginalImage.Width - 1;
             // Compares pixel by pixel with GetPixel, so the cost grows with width times height and
             // stops at the first difference.
-            for (x = 0; x <= loopTo; x++)
+            for (x = 0; x < OriginalImage.Width; x++)
             {
-                int loopTo1 = OriginalImage.Height - 1;
-                for (y = 0; y <= loopTo1; y++)
+                for (y = 0; y < OriginalImage.Height; y++)
                     if (OriginalImage.GetPixel(x, y) != CompareToImage.GetPixel(x, y))
                     {
                         return false;
@@ -103,20 +101,19 @@ namespace ElroDor.Tools.Common
                 {
                     // The value is read before setting, so a missing member or a wrong type raises
                     // MissingMemberException or InvalidCastException before any write is tried.
-                    T ProbablyError = GetValue();
+                    GetValue();
                     try
                     {
                         AccessValue(this, value);
                     }
                     catch (ArgumentException ex)
                     {
-                        ArgumentException e = ex;
                         // Only an ArgumentException with exactly this message starts another
                         // attempt through SetMyValue, which goes back through this setter. Any
                         // other ArgumentException is rethrown.
-                        if (e.Message != "Destination array was not long enough. Check destIndex and length, and the array's lower bounds.")
+                        if (ex.Message != "Destination array was not long enough. Check destIndex and length, and the array's lower bounds.")
                         {
-                            throw e;
+                            throw ex;
                         }
                         else
                         {
@@ -132,24 +129,18 @@ namespace ElroDor.Tools.Common
                 Value = SetValue;
             }
 
-            private delegate void AccessValueDelegate<T1>(StringMember<T1> PA, T1 Value);
+            private delegate void AccessValueDelegate<T1>(StringMember<T1> Member, T1 Value);
 
-            internal static void AccessValue<T0>(StringMember<T0> PA, T0 Value)
+            internal static void AccessValue<T0>(StringMember<T0> Member, T0 Value)
             {
                 // When ParentClass is a Control whose InvokeRequired is true, the write is sent to
                 // that control's thread. InvokeRequired is read by late binding, and any other
                 // parent is written on the calling thread.
-                if (Operators.ConditionalCompareObjectEqual(PA.ParentClass is Control && Conversions.ToBoolean(Operators.ConditionalCompareObjectEqual(NewLateBinding.LateGet(PA.ParentClass, null, "InvokeRequired", new object[0], null, null, null), true, false)), true, false))
+                if (Member.ParentClass is Control && Conversions.ToBoolean(NewLateBinding.LateGet(Member.ParentClass, null, "InvokeRequired", new object[0], null, null, null)))
                 {
-                    Control Parent;
-                    Parent = (Control)PA.ParentClass;
-                    AccessValueDelegate<T0> ToExecute = new AccessValueDelegate<T0>(AccessValue);
-                    object[] Paramarr = new object[2];
-                    Paramarr[0] = PA;
-                    Paramarr[1] = Value;
                     // Invoke blocks until the delegate has run on the control's thread. There
                     // InvokeRequired is false, so the nested call takes the direct branch.
-                    Parent.Invoke(ToExecute, Paramarr);
+                    ((Control)Member.ParentClass).Invoke(new AccessValueDelegate<T0>(AccessValue), new object[] { Member, Value });
                 }
                 else
                 {
@@ -158,20 +149,19 @@ namespace ElroDor.Tools.Common
                         // The set goes through CallByName, so MemberName must name a property or
                         // field that can be written, and Value is converted late-bound to its
                         // type.
-                        Versioned.CallByName(RuntimeHelpers.GetObjectValue(PA.ParentClass), PA.MemberName, CallType.Set, new object[] { Value });
+                        Versioned.CallByName(RuntimeHelpers.GetObjectValue(Member.ParentClass), Member.MemberName, CallType.Set, new object[] { Value });
                     }
                     catch (ArgumentException ex)
                     {
-                        ArgumentException e = ex;
                         // Same exact-message rule as in the Value setter: only this message
                         // retries the same call.
-                        if (e.Message != "Destination array was not long enough. Check destIndex and length, and the array's lower bounds.")
+                        if (ex.Message != "Destination array was not long enough. Check destIndex and length, and the array's lower bounds.")
                         {
-                            throw e;
+                            throw ex;
                         }
                         else
                         {
-                            AccessValue(PA, Value);
+                            AccessValue(Member, Value);
                         }
                     }
                 }
@@ -187,16 +177,14 @@ namespace ElroDor.Tools.Common
                             RuntimeHelpers.GetObjectValue(ParentClass), MemberName, CallType.Get, new object[0])
                     ));
                 }
-                catch (InvalidCastException ex)
+                catch (InvalidCastException)
                 {
-                    InvalidCastException e = ex;
                     // Replaced with a message naming T; the original exception is not kept as the
                     // inner exception.
                     throw new InvalidCastException("The type of member (It got from MemberName) must be a " + typeof(T).Name + ".");
                 }
-                catch (MissingMemberException ex)
+                catch (MissingMemberException)
                 {
-                    MissingMemberException e = ex;
                     // Rethrown with the parent type name and member name so the failing lookup can
                     // be identified.
                     throw new MissingMemberException(ParentClass.GetType().Name, MemberName);
@@ -395,8 +383,8 @@ namespace ElroDor.Tools.Common
             Form ParentForm = null;
             Point Error = new Point();
             Point Location = new Point(Control.Left, Control.Top);
-            // Assign walks up one parent per pass, and the loop ends once Parent is null.
-            while (Assign(ref Control, Control.Parent) != null)
+            // Each pass walks up one parent, and the loop ends once Parent is null.
+            while ((Control = Control.Parent) != null)
             {
                 ParentForm = Control as Form;
                 if (ParentForm != null)
@@ -419,7 +407,7 @@ namespace ElroDor.Tools.Common
             Control Origin = Control;
             // Moves Origin up one container at a time, adding each container's offset, so its
             // on-screen position stays the same while its parent changes.
-            while (Assign(ref Control, Control.Parent) != null)
+            while ((Control = Control.Parent) != null)
             {
                 ParentForm = Control as Form;
                 if (ParentForm != null)
@@ -451,7 +439,7 @@ namespace ElroDor.Tools.Common
         public static Form GetParentForm(Control Control)
         {
             Form ParentForm = null;
-            while (Assign(ref Control, Control.Parent) != null)
+            while ((Control = Control.Parent) != null)
             {
                 ParentForm = Control as Form;
                 if (ParentForm != null)
@@ -460,12 +448,6 @@ namespace ElroDor.Tools.Common
                 }
             }
             return null;
-        }
-
-        private static T Assign<T>(ref T Target, T Value)
-        {
-            Target = Value;
-            return Value;
         }
 
         public static void SetRight(Control Control, int Right)
@@ -570,17 +552,15 @@ namespace ElroDor.Tools.Common
             get
             {
                 FileInfo Info;
-                ThemeInfo ThemeInfo = ThemeInfo.CurrentTheme;
-                if (ThemeInfo.FileName != null && AeroSupport)
+                ThemeInfo Theme = ThemeInfo.CurrentTheme;
+                if (Theme.FileName != null && AeroSupport)
                 {
-                    Info = new FileInfo(ThemeInfo.CurrentTheme.FileName);
+                    Info = new FileInfo(Theme.FileName);
                     // True only when both the theme file name without its extension and its folder
                     // name are "aero", compared in lower case.
                     if (Path.GetFileNameWithoutExtension(Info.Name).ToLower() != "aero" || Info.Directory.Name.ToLower() != "aero")
                     {
-                        {
-                            return false;
-                        }
+                        return false;
                     }
                     else
                     {
