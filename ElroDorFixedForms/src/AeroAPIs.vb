@@ -75,7 +75,7 @@ Public Class AeroAPIs
     End Structure
 
     <StructLayout(LayoutKind.Sequential)>
-    Public Structure WDM_COLORIZATION_PARAMS
+    Public Structure DWM_COLORIZATION_PARAMS
         Public Color1 As UInteger
         Public Color2 As UInteger
         Public Intensity As UInteger
@@ -168,13 +168,13 @@ Public Class AeroAPIs
     ''' Exported by dwmapi only by its ordinal, 127.
     ''' </summary>
     <DllImport("dwmapi", EntryPoint:="#127")>
-    Public Shared Function DwmGetColorizationParameters(ByRef parameters As WDM_COLORIZATION_PARAMS) As Integer
+    Public Shared Function DwmGetColorizationParameters(ByRef parameters As DWM_COLORIZATION_PARAMS) As Integer
     End Function
     ''' <summary>
     ''' Exported by dwmapi only by its ordinal, 131.
     ''' </summary>
     <DllImport("dwmapi", EntryPoint:="#131")>
-    Public Shared Function DwmSetColorizationParameters(ByRef parameters As WDM_COLORIZATION_PARAMS, ByVal unknown As UInteger) As Integer
+    Public Shared Function DwmSetColorizationParameters(ByRef parameters As DWM_COLORIZATION_PARAMS, ByVal unknown As UInteger) As Integer
     End Function
 
     <DllImport("user32", EntryPoint:="SendMessageW")>

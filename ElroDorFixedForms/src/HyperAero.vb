@@ -394,7 +394,7 @@ Public Class HyperAero
             colr(1) = value.G
             colr(2) = value.R
             colr(3) = value.A
-            Dim c As AeroAPIs.WDM_COLORIZATION_PARAMS
+            Dim c As AeroAPIs.DWM_COLORIZATION_PARAMS
             AeroAPIs.DwmGetColorizationParameters(c)
             ' -1 keeps the intensity DWM already reports. Any other value overrides it.
             If IntensityForAeroColor <> -1 Then
@@ -443,7 +443,7 @@ Public Class HyperAero
         Set(ByVal value As Boolean)
             If AeroSupport = False Then Return
             Dim i As String
-            Dim c As AeroAPIs.WDM_COLORIZATION_PARAMS
+            Dim c As AeroAPIs.DWM_COLORIZATION_PARAMS
             AeroAPIs.DwmGetColorizationParameters(c)
             c.Opaque = CUInt(value = False)
             AeroAPIs.DwmSetColorizationParameters(c, UInt32.MaxValue)
@@ -2456,12 +2456,12 @@ Public Class HyperAero
         Public Event MessageArrived(ByVal sender As Object, ByVal e As EventArgs)
         Public Event ColorChanged()
 
-        Private Const WM_SYSCOLORCHANGE As Integer = 798
+        Private Const WM_DWMCOMPOSITIONCHANGED As Integer = 798
         Private Const WM_DWMNCRENDERINGCHANGED As Integer = 799
         Private Const WM_DWMCOLORIZATIONCOLORCHANGED As Integer = 800
 
         ''' <summary>
-        ''' Gives the listener its own handle, so the system color and DWM notifications arrive here
+        ''' Gives the listener its own handle, so the DWM notifications arrive here
         ''' whatever the state of the form's handle.
         ''' </summary>
         Public Sub New()
@@ -2472,9 +2472,9 @@ Public Class HyperAero
 
         <DebuggerStepThrough()> _
         Protected Overrides Sub WndProc(ByRef m As Message)
-            ' Rendering or system color changes become AeroEffectEnabled or AeroEffectDisabled,
+            ' Composition or rendering changes become AeroEffectEnabled or AeroEffectDisabled,
             ' chosen from the current composition state.
-            If m.Msg = WM_SYSCOLORCHANGE OrElse m.Msg = WM_DWMNCRENDERINGCHANGED Then
+            If m.Msg = WM_DWMCOMPOSITIONCHANGED OrElse m.Msg = WM_DWMNCRENDERINGCHANGED Then
                 RaiseEvent MessageArrived(Me, New EventArgs)
             End If
             If m.Msg = WM_DWMCOLORIZATIONCOLORCHANGED Then

@@ -122,7 +122,7 @@ Public Class AeroTests
                 HyperAero.IntensityForAeroColor = 70
                 HyperAero.AeroColor = Color.FromArgb(255, 0, 128, 255)
                 Assert.Equal(Color.FromArgb(255, 0, 128, 255).ToArgb, HyperAero.AeroColor.ToArgb)
-                Dim Params As AeroAPIs.WDM_COLORIZATION_PARAMS
+                Dim Params As AeroAPIs.DWM_COLORIZATION_PARAMS
                 AeroAPIs.DwmGetColorizationParameters(Params)
                 Assert.Equal(&HFF0080FFUI, Params.Color1)
                 Assert.Equal(70UI, Params.Intensity)
