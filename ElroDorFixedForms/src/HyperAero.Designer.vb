@@ -23,40 +23,40 @@ Partial Class HyperAero
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         components = New System.ComponentModel.Container
-        t1 = New System.Windows.Forms.Timer(components)
-        tsh = New System.Windows.Forms.Timer(components)
-        tend = New System.Windows.Forms.Timer(components)
-        tendf = New System.Windows.Forms.Timer(components)
-        tn = New System.Windows.Forms.Timer(components)
-        tG = New System.Windows.Forms.Timer(components)
+        FadeInTimer = New System.Windows.Forms.Timer(components)
+        SlideInTimer = New System.Windows.Forms.Timer(components)
+        EndTimer = New System.Windows.Forms.Timer(components)
+        EndFadeTimer = New System.Windows.Forms.Timer(components)
+        IntervalTimer = New System.Windows.Forms.Timer(components)
+        TurnGradientTimer = New System.Windows.Forms.Timer(components)
         Me.SuspendLayout()
         '
-        't1
+        'FadeInTimer
         '
-        t1.Enabled = True
-        t1.Interval = 25
+        FadeInTimer.Enabled = True
+        FadeInTimer.Interval = 25
         '
-        'tsh
+        'SlideInTimer
         '
-        tsh.Enabled = True
-        tsh.Interval = 5
+        SlideInTimer.Enabled = True
+        SlideInTimer.Interval = 5
         '
-        'tend
+        'EndTimer
         '
-        tend.Interval = 3000
+        EndTimer.Interval = 3000
         '
-        'tendf
+        'EndFadeTimer
         '
-        tendf.Interval = 6000
+        EndFadeTimer.Interval = 6000
         '
-        'tn
+        'IntervalTimer
         '
-        tn.Enabled = True
-        tn.Interval = 1
+        IntervalTimer.Enabled = True
+        IntervalTimer.Interval = 1
         '
-        'tG
+        'TurnGradientTimer
         '
-        tG.Interval = 200
+        TurnGradientTimer.Interval = 200
         '
         'HyperAero
         '
@@ -71,11 +71,11 @@ Partial Class HyperAero
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents t1 As System.Windows.Forms.Timer
-    Friend WithEvents tsh As System.Windows.Forms.Timer
-    Friend WithEvents tend As System.Windows.Forms.Timer
-    Friend WithEvents tendf As System.Windows.Forms.Timer
-    Friend WithEvents tn As System.Windows.Forms.Timer
-    Friend WithEvents tG As System.Windows.Forms.Timer
+    Friend WithEvents FadeInTimer As System.Windows.Forms.Timer
+    Friend WithEvents SlideInTimer As System.Windows.Forms.Timer
+    Friend WithEvents EndTimer As System.Windows.Forms.Timer
+    Friend WithEvents EndFadeTimer As System.Windows.Forms.Timer
+    Friend WithEvents IntervalTimer As System.Windows.Forms.Timer
+    Friend WithEvents TurnGradientTimer As System.Windows.Forms.Timer
 
 End Class

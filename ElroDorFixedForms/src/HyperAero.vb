@@ -33,7 +33,7 @@ Public Class HyperAero
         If AeroEnabled = False Then Return
         If AutoOffGradientOnAero = True Then
             ' Writes the field rather than GradientEnabled, so TempGE keeps the user's setting.
-            ' FrmHyperGrahic_AeroEffectDisabled restores it from there.
+            ' HyperAero_AeroEffectDisabled restores it from there.
             isgv = False
         End If
         Me.BackgroundImage = Nothing
@@ -75,10 +75,10 @@ Public Class HyperAero
         End If
     End Sub
     ''' <summary>
-    ''' Undoes FrmHyperGrahic_AeroEffectEnabled: the image captured in Load, the saved gradient flag
+    ''' Undoes HyperAero_AeroEffectEnabled: the image captured in Load, the saved gradient flag
     ''' and the system control color.
     ''' </summary>
-    Private Sub FrmHyperGrahic_AeroEffectDisabled(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.AeroEffectDisabled
+    Private Sub HyperAero_AeroEffectDisabled(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.AeroEffectDisabled
         If DesignMode Then Return
         If AutoAeroChange = True Then
             Me.BackgroundImage = RealBackGroundImage
@@ -90,7 +90,7 @@ Public Class HyperAero
     ''' <summary>
     ''' Saves the gradient choice before ResetAeroBackground, through ReadyForAero, switches it off.
     ''' </summary>
-    Private Sub FrmHyperGrahic_AeroEffectEnabled(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.AeroEffectEnabled
+    Private Sub HyperAero_AeroEffectEnabled(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.AeroEffectEnabled
         If DesignMode Then Return
         If AutoAeroChange = True Then
             TempGE = GradientEnabled
@@ -1205,11 +1205,11 @@ Public Class HyperAero
             Return 1000 - speedtgv
         End Get
         Set(ByVal value As Integer)
-            ' Also inverted, into tG.Interval: 800 gives 200 ms. 0 becomes 1 and 1000 or more
-            ' becomes 999, so the interval stays between 1 and 999 for those inputs.
+            ' Also inverted, into TurnGradientTimer.Interval: 800 gives 200 ms. 0 becomes 1 and 1000
+            ' or more becomes 999, so the interval stays between 1 and 999 for those inputs.
             If value >= 1000 Then value = 999 Else If value = 0 Then value = 1
             speedtgv = 1000 - value
-            tG.Interval = speedtgv
+            TurnGradientTimer.Interval = speedtgv
         End Set
     End Property
     Dim speedtgv2 As Integer = 4
@@ -1226,7 +1226,8 @@ Public Class HyperAero
             Return speedtgv2
         End Get
         Set(ByVal value As Integer)
-            ' Degrees added to or taken from the gradient angle on each tG tick. 0 becomes 1.
+            ' Degrees added to or taken from the gradient angle on each TurnGradientTimer tick. 0
+            ' becomes 1.
             If value = 0 Then value = 1 Else If value = 360 Then value = 361
             speedtgv2 = value
         End Set
@@ -1405,9 +1406,10 @@ Public Class HyperAero
         End Get
         Set(ByVal value As Boolean)
             TurnGradientEnablev = value
-            ' In design mode only the flag is stored. Fsh_Load starts tG at run time.
+            ' In design mode only the flag is stored. HyperAero_Load starts TurnGradientTimer at run
+            ' time.
             If Me.DesignMode Then Return
-            tG.Enabled = value
+            TurnGradientTimer.Enabled = value
         End Set
     End Property
     Private _BeforeFadeOpacity As Double = 0
@@ -1586,7 +1588,7 @@ Public Class HyperAero
         If Not AeroEnabled Then Return
         DragMove()
     End Sub
-    Private Sub AeroBMovable_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub AeroOrBasicMovable_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         ' Drags when Aero is on or the basic theme is active.
         If Not AeroEnabled AndAlso Not IsBasicTheme Then Return
         DragMove()
@@ -1666,13 +1668,13 @@ Public Class HyperAero
         AddHandler Control.MouseDown, AddressOf AeroMarginMovable_MouseDown
     End Sub
     Public Sub AddAeroOrBasicMovableControl(ByVal Control As Control)
-        AddHandler Control.MouseDown, AddressOf AeroBMovable_MouseDown
+        AddHandler Control.MouseDown, AddressOf AeroOrBasicMovable_MouseDown
     End Sub
     Public Sub RemoveMovableControl(ByVal Control As Control)
         RemoveHandler Control.MouseDown, AddressOf Movable_MouseDown
     End Sub
     Public Sub RemoveAeroOrBasicMovableControl(ByVal Control As Control)
-        RemoveHandler Control.MouseDown, AddressOf AeroBMovable_MouseDown
+        RemoveHandler Control.MouseDown, AddressOf AeroOrBasicMovable_MouseDown
     End Sub
     Public Sub RemoveAeroMovableControl(ByVal Control As Control)
         RemoveHandler Control.MouseDown, AddressOf AeroMovable_MouseDown
@@ -1738,10 +1740,10 @@ Public Class HyperAero
                 GradientBlend.DrawGradient(e.Graphics, BackgroundGradient, rs, HG)
             End If
         End If
-        RefeshFrame(e.Graphics)
+        RefreshFrame(e.Graphics)
         MyBase.OnPaint(e)
     End Sub
-    Private Sub RefeshFrame(ByVal Graphics As Graphics)
+    Private Sub RefreshFrame(ByVal Graphics As Graphics)
         If IsEtendingFrameInNonAero Then
             Graphics.FillRectangles(New SolidBrush(CurrentCaptionColor), AeroMargins.ToRectangles(Me))
         End If
@@ -1797,7 +1799,7 @@ Public Class HyperAero
         AeroAPIs.SetWindowThemeAttribute(Handle, AeroAPIs.WINDOWTHEMEATTRIBUTETYPE.WTA_NONCLIENT, _
                                          Options, Marshal.SizeOf(GetType(AeroAPIs.WTA_OPTIONS)))
     End Sub
-    Private Sub Fsh_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub HyperAero_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         RealShow = True
         Icon = RealIcon
         If Me.DesignMode Then
@@ -1808,7 +1810,7 @@ Public Class HyperAero
         ' final place before the animation.
         Opacity = 0
         UpdateRealTop()
-        If TurnGradientEnablev = True Then tG.Enabled = True
+        If TurnGradientEnablev = True Then TurnGradientTimer.Enabled = True
         ' Captures the designer background image before ResetAeroBackground clears it. The
         ' Aero-disabled handler restores it from here.
         RealBackGroundImage = BackgroundImage
@@ -1832,13 +1834,14 @@ Public Class HyperAero
     ''' Fade-in step. Opacity climbs by SpeedOfFade2 until it reaches RealOpacity. With 0 → 1 in
     ''' steps of 0.04, that takes 25 ticks.
     ''' </summary>
-    Private Sub t1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles t1.Tick
+    Private Sub FadeInTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles FadeInTimer.Tick
 
         If Me.DesignMode Then Return
         If Opacity >= RealOpacity Then
-            t1.Enabled = False
-            ' AfterStartAnimationFinish is raised once, by whichever of t1 and tsh stops last.
-            If tsh.Enabled Then Return
+            FadeInTimer.Enabled = False
+            ' AfterStartAnimationFinish is raised once, by whichever of FadeInTimer and SlideInTimer
+            ' stops last.
+            If SlideInTimer.Enabled Then Return
             RaiseEvent AfterStartAnimationFinish(Me)
         Else
             Opacity = Opacity + SpeedOfFade2
@@ -1849,11 +1852,11 @@ Public Class HyperAero
     ''' Slide-in step. Top moves up by SpeedOfSlide2 until it is at RealTop; the last step stops
     ''' there.
     ''' </summary>
-    Private Sub tsh_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsh.Tick
+    Private Sub SlideInTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles SlideInTimer.Tick
         If Me.DesignMode Then Return
         If Top <= RealTop Then
-            tsh.Enabled = False
-            If t1.Enabled Then Return
+            SlideInTimer.Enabled = False
+            If FadeInTimer.Enabled Then Return
             RaiseEvent AfterStartAnimationFinish(Me)
         Else
             Top = Math.Max(Top - SpeedOfSlide2, RealTop)
@@ -1861,32 +1864,32 @@ Public Class HyperAero
     End Sub
     ''' <summary>
     ''' Drives the end animation. Slide moves the form down by SpeedOfSlide2 per tick. Fade hands
-    ''' over to tendf at once. Every other mode slides down and fades out together.
+    ''' over to EndFadeTimer at once. Every other mode slides down and fades out together.
     ''' </summary>
-    Private Sub tend_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tend.Tick
+    Private Sub EndTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles EndTimer.Tick
         If Me.DesignMode Then Return
-        t1.Enabled = False
-        ' After the first tick, tend runs at speedv, which is 100 minus SpeedOfFade.
-        tend.Interval = speedv
+        FadeInTimer.Enabled = False
+        ' After the first tick, EndTimer runs at speedv, which is 100 minus SpeedOfFade.
+        EndTimer.Interval = speedv
         Select Case EndAnimationMode
             Case AnimationMode.Slide
                 ' The slide ends and the form closes once Top reaches screen height minus 2.
                 If Me.Top >= My.Computer.Screen.Bounds.Height - 2 Then
-                    tend.Enabled = False
+                    EndTimer.Enabled = False
                     RealClose = True
                     Me.Close()
                     Return
                 End If
                 Me.Top += SpeedOfSlide2
             Case AnimationMode.Fade
-                tendf.Enabled = True
-                tend.Enabled = False
+                EndFadeTimer.Enabled = True
+                EndTimer.Enabled = False
             Case Else
-                ' isstart is set by the first tendf tick, so tendf is started only once while the
-                ' slide goes on.
-                If Not isstart Then tendf.Enabled = True
+                ' isstart is set by the first EndFadeTimer tick, so EndFadeTimer is started only
+                ' once while the slide goes on.
+                If Not isstart Then EndFadeTimer.Enabled = True
                 If Me.Top >= My.Computer.Screen.Bounds.Height - 2 Then
-                    tend.Enabled = False
+                    EndTimer.Enabled = False
                     Return
                 End If
                 Me.Top += SpeedOfSlide2
@@ -1915,16 +1918,16 @@ Public Class HyperAero
     ''' </summary>
     Public Overloads Sub Close()
         If Not AnimationVisible Then
-            ' RealHide must be True before Visible changes, so Fsh_Shown does not treat this as
-            ' another animated hide.
+            ' RealHide must be True before Visible changes, so HyperAero_VisibleChanged does not
+            ' treat this as another animated hide.
             RealHide = True
             Me.Visible = False
-            ' RealShow is set back to True only after Visible = False has raised VisibleChanged.
-            ' At that moment RealShow is still False, so Fsh_Shown returns without starting the
-            ' opening animation. The next Show then animates normally.
+            ' RealShow is set back to True only after Visible = False has raised VisibleChanged. At
+            ' that moment RealShow is still False, so HyperAero_VisibleChanged returns without
+            ' starting the opening animation. The next Show then animates normally.
             RealShow = True
-            tend.Enabled = False
-            tendf.Enabled = False
+            EndTimer.Enabled = False
+            EndFadeTimer.Enabled = False
             RealClose = False
         Else
             MyBase.Close()
@@ -1932,8 +1935,8 @@ Public Class HyperAero
     End Sub
     Public Overloads Sub Show(Optional ByVal Owner As System.Windows.Forms.IWin32Window = Nothing)
         RealShow = True
-        tend.Enabled = False
-        tendf.Enabled = False
+        EndTimer.Enabled = False
+        EndFadeTimer.Enabled = False
         If Not Owner Is Nothing Then
             MyBase.Show(Owner)
         Else
@@ -1944,14 +1947,14 @@ Public Class HyperAero
     ''' Each tick takes SpeedOfEndFade off the opacity. With 1.0 and 0.2, that gives 5 ticks before
     ''' the form reaches 0 and closes for real.
     ''' </summary>
-    Private Sub tendf_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tendf.Tick
+    Private Sub EndFadeTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles EndFadeTimer.Tick
         If Me.DesignMode Then Return
         isstart = True
         If Me.Opacity <= 0 Then
-            tend.Enabled = False
+            EndTimer.Enabled = False
             isstart = False
-            ' RealClose must be True before Close so Fsh_FormClosing lets the close through
-            ' instead of restarting tend.
+            ' RealClose must be True before Close so HyperAero_FormClosing lets the close through
+            ' instead of restarting EndTimer.
             RealClose = True
             Me.Close()
         Else
@@ -1959,20 +1962,20 @@ Public Class HyperAero
         End If
     End Sub
     ''' <summary>
-    ''' One-shot timer, enabled again on each show. Its intervals replace the ones Fsh_Shown just
-    ''' set from speedv. With the defaults SpeedOfSlide2 = 6 and SpeedOfSlide = 1, this gives tendf
-    ''' 18 ms, t1 6 ms and tsh 1 ms.
+    ''' One-shot timer, enabled again on each show. Its intervals replace the ones
+    ''' HyperAero_VisibleChanged just set from speedv. With the defaults SpeedOfSlide2 = 6 and
+    ''' SpeedOfSlide = 1, this gives EndFadeTimer 18 ms, FadeInTimer 6 ms and SlideInTimer 1 ms.
     ''' </summary>
-    Private Sub tn_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tn.Tick
+    Private Sub IntervalTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles IntervalTimer.Tick
         If Me.DesignMode Then Return
-        tendf.Interval = SpeedOfSlide2 * 3
-        t1.Interval = SpeedOfSlide2
-        tsh.Interval = SpeedOfSlide
-        tn.Enabled = False
+        EndFadeTimer.Interval = SpeedOfSlide2 * 3
+        FadeInTimer.Interval = SpeedOfSlide2
+        SlideInTimer.Interval = SpeedOfSlide
+        IntervalTimer.Enabled = False
     End Sub
     Dim isturn As Boolean
     ' Draw new gradient.
-    Private Sub tG_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tG.Tick
+    Private Sub TurnGradientTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TurnGradientTimer.Tick
         ' A GradientMode set through its property is first turned into a start angle. After that
         ' the angle animates freely and ishasgrdmode stays False.
         If ishasgrdmode = True Then
@@ -2021,26 +2024,26 @@ Public Class HyperAero
     ''' through once a timer has set RealClose = True and called Close again. BeforeFormClosing can
     ''' cancel before any timer is touched.
     ''' </summary>
-    Private Sub Fsh_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub HyperAero_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Me.DesignMode Then Return
         Dim ca As New CancelEventArgs
         RaiseEvent BeforeFormClosing(Me, ca)
         If ca.Cancel = True Then e.Cancel = True : Return
-        t1.Enabled = False
-        tsh.Enabled = False
+        FadeInTimer.Enabled = False
+        SlideInTimer.Enabled = False
         If Not RealClose Then
-            ' The 1 ms interval makes the first tend tick come at once. tend_Tick then sets its
+            ' The 1 ms interval makes the first EndTimer tick come at once. EndTimer_Tick then sets its
             ' own interval to speedv.
-            tend.Enabled = True
-            tend.Interval = 1
+            EndTimer.Enabled = True
+            EndTimer.Interval = 1
             e.Cancel = True
         Else
-            t1.Enabled = False
-            tsh.Enabled = False
-            tend.Enabled = False
-            tendf.Enabled = False
-            tG.Enabled = False
-            tn.Enabled = False
+            FadeInTimer.Enabled = False
+            SlideInTimer.Enabled = False
+            EndTimer.Enabled = False
+            EndFadeTimer.Enabled = False
+            TurnGradientTimer.Enabled = False
+            IntervalTimer.Enabled = False
             RaiseEvent RealClosing(sender, e)
         End If
         ' RealClose is cleared on every pass, including a cancelled one. It must be set to True
@@ -2252,29 +2255,29 @@ Public Class HyperAero
     Public Shared Sub LockSystem()
         Shell("rundll32 user32.dll,LockWorkStation", AppWinStyle.NormalFocus)
     End Sub
-    Private WithEvents BG As BackgroundWorker 'For Reset AeroBackground
+    Private WithEvents ResetWorker As BackgroundWorker 'For Reset AeroBackground
 #End Region
 #Region " Shown "
     Private COLOR_ACTIVECAPTION As Integer = 2
     Private COLOR_GRADIENTACTIVECAPTION As Integer = 27
     Public Declare Function GetSysColor Lib "user32" (ByVal nIndex As Integer) As Integer
 
-    Private Sub Fsh_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
+    Private Sub HyperAero_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
         If Me.DesignMode Then Return
         If AutoAeroChange AndAlso Me.Visible = True Then
             ' The worker waits 300 ms and then resets the glass. It runs on every show while
             ' AutoAeroChange is True.
-            BG = New BackgroundWorker
-            BG.RunWorkerAsync()
-            BG.Dispose()
+            ResetWorker = New BackgroundWorker
+            ResetWorker.RunWorkerAsync()
+            ResetWorker.Dispose()
         End If
         ' Setting Visible = False from outside plays the end animation. The form is made visible
-        ' again at once, tend starts with a 1 ms interval, and the real hide happens later through
+        ' again at once, EndTimer starts with a 1 ms interval, and the real hide happens later through
         ' the Close overload.
         If Not Me.Visible And Not RealHide Then
             AnimationVisible = False
-            tend.Interval = 1
-            tend.Enabled = True
+            EndTimer.Interval = 1
+            EndTimer.Enabled = True
             ' RealShow must be False before Visible = True. The nested VisibleChanged then falls
             ' through to the final Else instead of replaying the opening animation.
             RealShow = False
@@ -2311,9 +2314,9 @@ Public Class HyperAero
                     sp.Stop()
                     sp.Play()
             End Select
-            tsh.Enabled = True
-            t1.Enabled = True
-            tn.Enabled = True
+            SlideInTimer.Enabled = True
+            FadeInTimer.Enabled = True
+            IntervalTimer.Enabled = True
             ' The start position depends on the mode. ShortSlideFade places the form with its top
             ' Height - 20 px above the screen bottom, so a 300 px form on a 768 px screen starts
             ' at 488 and slides up to RealTop. LongSlideFade starts just below the screen.
@@ -2324,15 +2327,15 @@ Public Class HyperAero
                 Case AnimationMode.LongSlideFade
                     Me.Top = My.Computer.Screen.Bounds.Height
                 Case AnimationMode.Fade
-                    tsh.Enabled = False
+                    SlideInTimer.Enabled = False
                     Me.Top = RealTop
                 Case AnimationMode.Slide
-                    t1.Enabled = False
+                    FadeInTimer.Enabled = False
                     Me.Opacity = RealOpacity
                     Me.Top = My.Computer.Screen.Bounds.Height
                 Case AnimationMode.None
                     Opacity = RealOpacity
-                    t1.Enabled = False
+                    FadeInTimer.Enabled = False
                     Me.Top = RealTop
             End Select
             Select Case StartLocation
@@ -2345,8 +2348,8 @@ Public Class HyperAero
                     ' 483.
                     Me.Left = (My.Computer.Screen.Bounds.Width / 2) - (Me.Width / 2 + 50)
             End Select
-            tendf.Interval = speedv * 3
-            t1.Interval = speedv
+            EndFadeTimer.Interval = speedv * 3
+            FadeInTimer.Interval = speedv
         Else
             Return
         End If
@@ -2363,7 +2366,7 @@ Public Class HyperAero
         If StartPosition = FormStartPosition.CenterParent AndAlso CenterForm IsNot Nothing Then _
             RealTop = CenterForm.Top + CenterForm.Height / 2 - Me.Height / 2
     End Sub
-    Private Sub BG_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BG.DoWork
+    Private Sub ResetWorker_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles ResetWorker.DoWork
         ' Any failing statement in this handler is skipped, so a failed reset does not surface.
         ' The reset itself runs on the form's thread.
         On Error Resume Next
