@@ -15,7 +15,7 @@ Friend Class DropdownColorBlender
     Public Property Editor As BlendTypeEditor
     Public Property Context As ITypeDescriptorContext
     Public Property OldGradient As GradientBlend
-    Public ReadOnly Property GradientSaver As New BSaver With {.Parent = Me}
+    Public ReadOnly Property GradientSaver As New BlendSaver With {.Parent = Me}
 
     ''' <summary>
     ''' Built with the editor service that drops it down. The grid writes each edit back as it is

@@ -7,22 +7,22 @@ Imports System.Drawing.Design
 Imports System.Windows.Forms.Design
 Imports System.Security
 
-Friend Class BSaver
+Friend Class BlendSaver
     Friend Property Parent As DropdownColorBlender
     Public Property ColorBlend As GradientBlend
         Get
-            Return ForeColorBlendv
+            Return ColorBlendv
         End Get
         Set
             ' This is a reference comparison. A new GradientBlend with identical arrays still
             ' counts as a change, and assigning the same instance again does not call
             ' UpdateSource. Parent must be set before any changing assignment.
-            Dim Chg As Boolean = Value IsNot ForeColorBlendv
-            ForeColorBlendv = Value
-            If Chg Then Parent.UpdateSource()
+            Dim Changed As Boolean = Value IsNot ColorBlendv
+            ColorBlendv = Value
+            If Changed Then Parent.UpdateSource()
         End Set
     End Property
-    Private ForeColorBlendv As GradientBlend
+    Private ColorBlendv As GradientBlend
 End Class
 Public Class GradientBlend
     <Category("Appearance"), Description("The Color for the Point")>

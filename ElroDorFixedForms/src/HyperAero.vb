@@ -6,7 +6,7 @@ Imports ElroDor.Tools.Common.CommonTools
 
 Public Class HyperAero
 #Region " Gradients and BG "
-    Private BackgorundGradientv As New GradientBlend(New Color() {Color.AliceBlue, Color.RoyalBlue, Color.Navy}, _
+    Private BackgroundGradientv As New GradientBlend(New Color() {Color.AliceBlue, Color.RoyalBlue, Color.Navy}, _
                                                      New Single() {0.0F, 0.5F, 1.0F})
     ''' <summary>
     ''' The ColorBlend used to fill the form
@@ -18,10 +18,10 @@ Public Class HyperAero
     Editor(GetType(BlendTypeEditor), GetType(System.Drawing.Design.UITypeEditor))> _
     Public Property BackgroundGradient() As GradientBlend
         Get
-            Return BackgorundGradientv
+            Return BackgroundGradientv
         End Get
         Set(ByVal value As GradientBlend)
-            BackgorundGradientv = value
+            BackgroundGradientv = value
             Me.Invalidate()
         End Set
     End Property
@@ -32,9 +32,9 @@ Public Class HyperAero
     Public Sub ReadyForAero()
         If AeroEnabled = False Then Return
         If AutoOffGradientOnAero = True Then
-            ' Writes the field rather than GradientEnabled, so TempGE keeps the user's setting.
-            ' HyperAero_AeroEffectDisabled restores it from there.
-            isgv = False
+            ' Writes the field rather than GradientEnabled, so SavedGradientEnabled keeps the user's
+            ' setting. HyperAero_AeroEffectDisabled restores it from there.
+            GradientEnabledv = False
         End If
         Me.BackgroundImage = Nothing
         Me.BackColor = Color.Black
@@ -54,23 +54,24 @@ Public Class HyperAero
         b.Enabled = True
         b = Nothing
     End Sub
-    Private ACt As Color = AeroColor
+    Private LastAeroColor As Color = AeroColor
 
-    Private ATt As Boolean = AeroTransparentyEnabled
+    Private LastAeroTransparentyEnabled As Boolean = AeroTransparentyEnabled
     Private Sub HyperAero_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Deactivate
         Invalidate()
     End Sub
     ''' <summary>
-    ''' HookWindow reports one combined change. The cached ACt and ATt let each specific event fire
-    ''' only when its own value really changed.
+    ''' HookWindow reports one combined change. The cached LastAeroColor and
+    ''' LastAeroTransparentyEnabled let each specific event fire only when its own value really
+    ''' changed.
     ''' </summary>
     Private Sub HyperAero_AeroColorOrTransparentyChanged(ByVal Sender As Object, ByVal e As EventArgs) Handles Me.AeroColorOrTransparentyChanged
-        If AeroColor <> ACt Then
-            ACt = AeroColor
+        If AeroColor <> LastAeroColor Then
+            LastAeroColor = AeroColor
             RaiseEvent AeroColorChanged(Me, EventArgs.Empty)
         End If
-        If AeroTransparentyEnabled <> ATt Then
-            ATt = AeroTransparentyEnabled
+        If AeroTransparentyEnabled <> LastAeroTransparentyEnabled Then
+            LastAeroTransparentyEnabled = AeroTransparentyEnabled
             RaiseEvent AeroTransparentyChanged(Me, EventArgs.Empty)
         End If
     End Sub
@@ -82,18 +83,18 @@ Public Class HyperAero
         If DesignMode Then Return
         If AutoAeroChange = True Then
             Me.BackgroundImage = RealBackGroundImage
-            GradientEnabled = TempGE
+            GradientEnabled = SavedGradientEnabled
             BackColor = SystemColors.Control
         End If
     End Sub
-    Dim TempGE As Boolean
+    Dim SavedGradientEnabled As Boolean
     ''' <summary>
     ''' Saves the gradient choice before ResetAeroBackground, through ReadyForAero, switches it off.
     ''' </summary>
     Private Sub HyperAero_AeroEffectEnabled(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.AeroEffectEnabled
         If DesignMode Then Return
         If AutoAeroChange = True Then
-            TempGE = GradientEnabled
+            SavedGradientEnabled = GradientEnabled
             ResetAeroBackground()
         End If
     End Sub
@@ -785,8 +786,8 @@ Public Class HyperAero
             Return
         End If
         Dim hDirtyRgn As IntPtr = New IntPtr
-        Dim HRegn As System.Drawing.Region = Graphics.Clip
-        Dim hAlphaRgn As IntPtr = HRegn.GetHrgn(Graphics)
+        Dim Clip As System.Drawing.Region = Graphics.Clip
+        Dim hAlphaRgn As IntPtr = Clip.GetHrgn(Graphics)
         Dim hdc As IntPtr = Graphics.GetHdc
         Dim hMemDC As IntPtr = AeroAPIs.CreateCompatibleDC(hdc)
 
@@ -829,7 +830,7 @@ Public Class HyperAero
             AeroAPIs.BitBlt(hdc, bounds.Left, bounds.Top, bounds.Width, bounds.Height, hMemDC, 0, 0, &HCC0020)
         End If
         AeroAPIs.DeleteObject(hAlphaRgn)
-        HRegn.Dispose()
+        Clip.Dispose()
 
         AeroAPIs.SelectObject(hMemDC, hOldFont)
         AeroAPIs.SelectObject(hMemDC, hOldBitmap)
@@ -1171,7 +1172,7 @@ Public Class HyperAero
         End Set
     End Property
 
-    Dim speedv As Integer = 20
+    Dim FadeInterval As Integer = 20
     ''' <summary>
     ''' The speed of fade.
     ''' </summary>
@@ -1182,16 +1183,16 @@ Public Class HyperAero
     Description("The speed of fade.")> _
     Public Property SpeedOfFade() As Integer
         Get
-            ' Stored inverted as the fade interval in ms. SpeedOfFade = 80 gives speedv = 20, so a
+            ' Stored inverted as the fade interval in ms. SpeedOfFade = 80 gives FadeInterval = 20, so a
             ' larger value means faster steps. 100 or more becomes 99, an interval of 1.
-            Return 100 - speedv
+            Return 100 - FadeInterval
         End Get
         Set(ByVal value As Integer)
             If value >= 100 Then value = 99
-            speedv = 100 - value
+            FadeInterval = 100 - value
         End Set
     End Property
-    Dim speedtgv As Integer = 200
+    Dim TurnGradientInterval As Integer = 200
     ''' <summary>
     ''' The speed of gradient turning.
     ''' </summary>
@@ -1202,17 +1203,17 @@ Public Class HyperAero
     Description("The speed of gradient turning.")> _
     Public Property SpeedOfTurnGradient() As Integer
         Get
-            Return 1000 - speedtgv
+            Return 1000 - TurnGradientInterval
         End Get
         Set(ByVal value As Integer)
             ' Also inverted, into TurnGradientTimer.Interval: 800 gives 200 ms. 0 becomes 1 and 1000
             ' or more becomes 999, so the interval stays between 1 and 999 for those inputs.
             If value >= 1000 Then value = 999 Else If value = 0 Then value = 1
-            speedtgv = 1000 - value
-            TurnGradientTimer.Interval = speedtgv
+            TurnGradientInterval = 1000 - value
+            TurnGradientTimer.Interval = TurnGradientInterval
         End Set
     End Property
-    Dim speedtgv2 As Integer = 4
+    Dim SpeedOfTurnGradient2v As Integer = 4
     ''' <summary>
     ''' The speed of gradient turning.
     ''' </summary>
@@ -1223,16 +1224,16 @@ Public Class HyperAero
     Description("The speed of gradient turning.")> _
     Public Property SpeedOfTurnGradient2() As Integer
         Get
-            Return speedtgv2
+            Return SpeedOfTurnGradient2v
         End Get
         Set(ByVal value As Integer)
             ' Degrees added to or taken from the gradient angle on each TurnGradientTimer tick. 0
             ' becomes 1.
             If value = 0 Then value = 1 Else If value = 360 Then value = 361
-            speedtgv2 = value
+            SpeedOfTurnGradient2v = value
         End Set
     End Property
-    Dim isgv As Boolean = False
+    Dim GradientEnabledv As Boolean = False
     ''' <summary>
     ''' Is show gradient?
     ''' </summary>
@@ -1243,13 +1244,13 @@ Public Class HyperAero
     Description("Is show gradient?")> _
     Public Property GradientEnabled() As Boolean
         Get
-            Return isgv
+            Return GradientEnabledv
         End Get
         Set(ByVal value As Boolean)
-            isgv = value
-            ' TempGE tracks every explicit change. Turning Aero off later restores the value set
-            ' here, not the one in force when Aero came on.
-            TempGE = value
+            GradientEnabledv = value
+            ' SavedGradientEnabled tracks every explicit change. Turning Aero off later restores the
+            ' value set here, not the one in force when Aero came on.
+            SavedGradientEnabled = value
             Invalidate()
         End Set
     End Property
@@ -1304,7 +1305,7 @@ Public Class HyperAero
             EndAnimationModev = value
         End Set
     End Property
-    Dim speedForslidex As Integer = 1
+    Dim SpeedOfSlidev As Integer = 1
     ''' <summary>
     ''' The speed of slide.(smaller,faster)
     ''' </summary>
@@ -1315,14 +1316,14 @@ Public Class HyperAero
     Description("The speed of slide.(smaller,faster)")> _
     Public Property SpeedOfSlide() As Integer
         Get
-            Return speedForslidex
+            Return SpeedOfSlidev
         End Get
         Set(ByVal value As Integer)
             If value <= 0 Then value = 1
-            speedForslidex = value
+            SpeedOfSlidev = value
         End Set
     End Property
-    Dim speedForslide2x As Integer = 6
+    Dim SpeedOfSlide2v As Integer = 6
     ''' <summary>
     ''' You can change speed with this property very good.
     ''' </summary>
@@ -1333,15 +1334,15 @@ Public Class HyperAero
     Description("You can change speed with this property very good.")> _
     Public Property SpeedOfSlide2() As Integer
         Get
-            Return speedForslide2x
+            Return SpeedOfSlide2v
         End Get
         Set(ByVal value As Integer)
             If value <= 0 Then value = 1
-            speedForslide2x = value
+            SpeedOfSlide2v = value
         End Set
     End Property
     Dim gradientModev As System.Drawing.Drawing2D.LinearGradientMode = Drawing2D.LinearGradientMode.Vertical
-    Dim ishasgrdmode As Boolean = False
+    Dim UseGradientMode As Boolean = False
     ''' <summary>
     ''' set this or set gradient angel to change gradient angel.
     ''' </summary>
@@ -1356,7 +1357,7 @@ Public Class HyperAero
         End Get
         Set(ByVal value As System.Drawing.Drawing2D.LinearGradientMode)
             gradientModev = value
-            ishasgrdmode = True
+            UseGradientMode = True
             Invalidate()
         End Set
     End Property
@@ -1378,7 +1379,7 @@ Public Class HyperAero
             Invalidate()
         End Set
     End Property
-    Dim grdangel As Single = 90
+    Dim GradientAngelv As Single = 90
     ''' <summary>
     ''' set this or set gradient mode to change gradient angel.
     ''' </summary>
@@ -1389,11 +1390,11 @@ Public Class HyperAero
    Description("set this or set gradient mode to change gradient angel.")> _
     Public Property GradientAngel() As Single
         Get
-            Return grdangel
+            Return GradientAngelv
         End Get
         Set(ByVal value As Single)
-            grdangel = value
-            ishasgrdmode = False
+            GradientAngelv = value
+            UseGradientMode = False
             Invalidate()
         End Set
     End Property
@@ -1720,12 +1721,12 @@ Public Class HyperAero
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         If GradientEnabled Then
             Dim GraphicsH = e.Graphics
-            Dim HG As New GradientOptions
-            With HG
+            Dim Options As New GradientOptions
+            With Options
                 .Enabled = Enabled
                 .GradientAngel = GradientAngel
                 .GradientMode = GradientMode
-                .UseGradientMode = ishasgrdmode
+                .UseGradientMode = UseGradientMode
                 .GradientType = GradientType.Radial
             End With
             ' With background controls listed, the gradient fills only their rectangles. Otherwise
@@ -1733,11 +1734,11 @@ Public Class HyperAero
             If BackgroundControl IsNot Nothing AndAlso BackgroundControl.Length > 0 Then
                 For Each c As Control In BackgroundControl
                     Dim rc As New Rectangle(GetActualLocation(c), c.ClientSize)
-                    GradientBlend.DrawGradient(e.Graphics, BackgroundGradient, rc, HG)
+                    GradientBlend.DrawGradient(e.Graphics, BackgroundGradient, rc, Options)
                 Next
             Else
                 Dim rs = ClientRectangle
-                GradientBlend.DrawGradient(e.Graphics, BackgroundGradient, rs, HG)
+                GradientBlend.DrawGradient(e.Graphics, BackgroundGradient, rs, Options)
             End If
         End If
         RefreshFrame(e.Graphics)
@@ -1788,7 +1789,7 @@ Public Class HyperAero
         InitializeComponent()
 
     End Sub
-    Private isstart As Boolean = False
+    Private EndFadeStarted As Boolean = False
     Public Sub SetWindowThemeAttributes(ByVal Attributes As AeroAPIs.WTNCA)
         If WindowsAeroEnabled = False Then Return
 
@@ -1869,8 +1870,8 @@ Public Class HyperAero
     Private Sub EndTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles EndTimer.Tick
         If Me.DesignMode Then Return
         FadeInTimer.Enabled = False
-        ' After the first tick, EndTimer runs at speedv, which is 100 minus SpeedOfFade.
-        EndTimer.Interval = speedv
+        ' After the first tick, EndTimer runs at FadeInterval, which is 100 minus SpeedOfFade.
+        EndTimer.Interval = FadeInterval
         Select Case EndAnimationMode
             Case AnimationMode.Slide
                 ' The slide ends and the form closes once Top reaches screen height minus 2.
@@ -1885,9 +1886,9 @@ Public Class HyperAero
                 EndFadeTimer.Enabled = True
                 EndTimer.Enabled = False
             Case Else
-                ' isstart is set by the first EndFadeTimer tick, so EndFadeTimer is started only
+                ' EndFadeStarted is set by the first EndFadeTimer tick, so EndFadeTimer is started only
                 ' once while the slide goes on.
-                If Not isstart Then EndFadeTimer.Enabled = True
+                If Not EndFadeStarted Then EndFadeTimer.Enabled = True
                 If Me.Top >= My.Computer.Screen.Bounds.Height - 2 Then
                     EndTimer.Enabled = False
                     Return
@@ -1949,10 +1950,10 @@ Public Class HyperAero
     ''' </summary>
     Private Sub EndFadeTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles EndFadeTimer.Tick
         If Me.DesignMode Then Return
-        isstart = True
+        EndFadeStarted = True
         If Me.Opacity <= 0 Then
             EndTimer.Enabled = False
-            isstart = False
+            EndFadeStarted = False
             ' RealClose must be True before Close so HyperAero_FormClosing lets the close through
             ' instead of restarting EndTimer.
             RealClose = True
@@ -1963,7 +1964,7 @@ Public Class HyperAero
     End Sub
     ''' <summary>
     ''' One-shot timer, enabled again on each show. Its intervals replace the ones
-    ''' HyperAero_VisibleChanged just set from speedv. With the defaults SpeedOfSlide2 = 6 and
+    ''' HyperAero_VisibleChanged just set from FadeInterval. With the defaults SpeedOfSlide2 = 6 and
     ''' SpeedOfSlide = 1, this gives EndFadeTimer 18 ms, FadeInTimer 6 ms and SlideInTimer 1 ms.
     ''' </summary>
     Private Sub IntervalTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles IntervalTimer.Tick
@@ -1973,12 +1974,12 @@ Public Class HyperAero
         SlideInTimer.Interval = SpeedOfSlide
         IntervalTimer.Enabled = False
     End Sub
-    Dim isturn As Boolean
+    Dim TurningBackward As Boolean
     ' Draw new gradient.
     Private Sub TurnGradientTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TurnGradientTimer.Tick
         ' A GradientMode set through its property is first turned into a start angle. After that
-        ' the angle animates freely and ishasgrdmode stays False.
-        If ishasgrdmode = True Then
+        ' the angle animates freely and UseGradientMode stays False.
+        If UseGradientMode = True Then
             Select Case GradientMode
                 Case System.Drawing.Drawing2D.LinearGradientMode.Vertical
                     GradientAngel = 90
@@ -1990,18 +1991,18 @@ Public Class HyperAero
                     GradientAngel = 0
             End Select
         End If
-        ishasgrdmode = False
+        UseGradientMode = False
         ' The direction flips only when the angle lands exactly on 361 or -361. Whether it does
         ' depends on the start angle and the step.
-        If grdangel = 361 Then
-            isturn = True
-        ElseIf grdangel = -361 Then
-            isturn = False
+        If GradientAngelv = 361 Then
+            TurningBackward = True
+        ElseIf GradientAngelv = -361 Then
+            TurningBackward = False
         End If
-        If isturn = True Then
-            grdangel = grdangel - SpeedOfTurnGradient2
+        If TurningBackward = True Then
+            GradientAngelv = GradientAngelv - SpeedOfTurnGradient2
         Else
-            grdangel = grdangel + SpeedOfTurnGradient2
+            GradientAngelv = GradientAngelv + SpeedOfTurnGradient2
         End If
         Me.Invalidate()
     End Sub
@@ -2033,7 +2034,7 @@ Public Class HyperAero
         SlideInTimer.Enabled = False
         If Not RealClose Then
             ' The 1 ms interval makes the first EndTimer tick come at once. EndTimer_Tick then sets its
-            ' own interval to speedv.
+            ' own interval to FadeInterval.
             EndTimer.Enabled = True
             EndTimer.Interval = 1
             e.Cancel = True
@@ -2348,8 +2349,8 @@ Public Class HyperAero
                     ' 483.
                     Me.Left = (My.Computer.Screen.Bounds.Width / 2) - (Me.Width / 2 + 50)
             End Select
-            EndFadeTimer.Interval = speedv * 3
-            FadeInTimer.Interval = speedv
+            EndFadeTimer.Interval = FadeInterval * 3
+            FadeInTimer.Interval = FadeInterval
         Else
             Return
         End If

@@ -11,7 +11,7 @@ Public MustInherit Class UseHyperAero
     ''' later initializer reads FrmHyperAero. If this field moved below them, those reads would hit
     ''' Nothing and throw a NullReferenceException.
     ''' </summary>
-    Private Fsh As New HyperAero
+    Private FrmHyperAerov As New HyperAero
     ''' <summary>
     ''' The field initializers call this during construction, before a subclass's own fields and
     ''' constructor body have run, so an override must not depend on them. Replacing the window
@@ -20,10 +20,10 @@ Public MustInherit Class UseHyperAero
     ''' </summary>
     Protected Overridable Property FrmHyperAero() As HyperAero
         Get
-            Return Fsh
+            Return FrmHyperAerov
         End Get
         Set(ByVal value As HyperAero)
-            Fsh = value
+            FrmHyperAerov = value
         End Set
     End Property
     ''' <summary>
@@ -69,7 +69,7 @@ Public MustInherit Class UseHyperAero
     ''' comes from the window. Initializers bypass the setters, so a value taken from the window is
     ''' not clamped until it is set through the property.
     ''' </summary>
-    Private speedv As Integer = FrmHyperAero.SpeedOfFade
+    Private SpeedOfFadev As Integer = FrmHyperAero.SpeedOfFade
     ''' <summary>
     ''' The Speed of Fade Animation.
     ''' </summary>
@@ -84,7 +84,7 @@ Public MustInherit Class UseHyperAero
     <[ReadOnly](False)> _
     Public Property SpeedOfFade() As Integer
         Get
-            Return speedv
+            Return SpeedOfFadev
         End Get
         Set(ByVal value As Integer)
             ' Only the upper end is clamped: 150 becomes 99, but 0 and negative values are stored
@@ -92,14 +92,14 @@ Public MustInherit Class UseHyperAero
             If value >= 100 Then
                 value = 99
             End If
-            speedv = value
+            SpeedOfFadev = value
         End Set
     End Property
     ''' <summary>
     ''' The value is stored inverted: the field holds 1000 minus the public value, and the getter
     ''' undoes this. With a window value of 200, the field holds 800 and the property reads 200.
     ''' </summary>
-    Private speedtgv As Integer = 1000 - FrmHyperAero.SpeedOfTurnGradient
+    Private TurnGradientInterval As Integer = 1000 - FrmHyperAero.SpeedOfTurnGradient
     ''' <summary>
     ''' The Speed of Turn Gradient(smaller is faster)
     ''' </summary>
@@ -113,7 +113,7 @@ Public MustInherit Class UseHyperAero
     <[ReadOnly](False)> _
     Public Property SpeedOfTurnGradient() As Integer
         Get
-            Return 1000 - speedtgv
+            Return 1000 - TurnGradientInterval
         End Get
         Set(ByVal value As Integer)
             ' Large values and zero are adjusted. 1500 becomes 999 (field 1), and 0 becomes 1
@@ -124,10 +124,10 @@ Public MustInherit Class UseHyperAero
             ElseIf value = 0 Then
                 value = 1
             End If
-            speedtgv = 1000 - value
+            TurnGradientInterval = 1000 - value
         End Set
     End Property
-    Private speedtgv2 As Integer = FrmHyperAero.SpeedOfTurnGradient2
+    Private SpeedOfTurnGradient2v As Integer = FrmHyperAero.SpeedOfTurnGradient2
     <DesignOnly(False)> _
     <DefaultValue(4)> _
     <Category("Animation")> _
@@ -137,7 +137,7 @@ Public MustInherit Class UseHyperAero
     <[ReadOnly](False)> _
     Public Property SpeedOfTurnGradient2() As Integer
         Get
-            Return speedtgv2
+            Return SpeedOfTurnGradient2v
         End Get
         Set(ByVal value As Integer)
             ' Only the exact values 0 and 360 are moved, to 1 and 361. Every other value,
@@ -147,10 +147,10 @@ Public MustInherit Class UseHyperAero
             ElseIf value = 360 Then
                 value = 361
             End If
-            speedtgv2 = value
+            SpeedOfTurnGradient2v = value
         End Set
     End Property
-    Private isgv As Boolean = FrmHyperAero.GradientEnabled
+    Private GradientEnabledv As Boolean = FrmHyperAero.GradientEnabled
     ''' <summary>
     ''' Is Fill Gradient?
     ''' </summary>
@@ -163,10 +163,10 @@ Public MustInherit Class UseHyperAero
     <[ReadOnly](False)> _
     Public Property GradientEnabled() As Boolean
         Get
-            Return isgv
+            Return GradientEnabledv
         End Get
         Set(ByVal value As Boolean)
-            isgv = value
+            GradientEnabledv = value
         End Set
     End Property
     Private _StartLocation As HyperAero.LocationMode = FrmHyperAero.StartLocation
@@ -230,7 +230,7 @@ Public MustInherit Class UseHyperAero
             EndAnimationModev = value
         End Set
     End Property
-    Private speedForslidex As Integer = FrmHyperAero.SpeedOfSlide
+    Private SpeedOfSlidev As Integer = FrmHyperAero.SpeedOfSlide
     ''' <summary>
     ''' The speed of Slide
     ''' </summary>
@@ -245,17 +245,17 @@ Public MustInherit Class UseHyperAero
     <[ReadOnly](False)> _
     Public Property SpeedOfSlide() As Integer
         Get
-            Return speedForslidex
+            Return SpeedOfSlidev
         End Get
         Set(ByVal value As Integer)
             ' Once set through here, the value is at least 1; 0 or -3 become 1.
             If value <= 0 Then
                 value = 1
             End If
-            speedForslidex = value
+            SpeedOfSlidev = value
         End Set
     End Property
-    Private speedForslide2x As Integer = FrmHyperAero.SpeedOfSlide2
+    Private SpeedOfSlide2v As Integer = FrmHyperAero.SpeedOfSlide2
     ''' <summary>
     ''' use this property if SpeedOfSlide's value is too small!
     ''' </summary>
@@ -269,14 +269,14 @@ Public MustInherit Class UseHyperAero
     <[ReadOnly](False)> _
     Public Property SpeedOfSlide2() As Integer
         Get
-            Return speedForslide2x
+            Return SpeedOfSlide2v
         End Get
         Set(ByVal value As Integer)
             ' Same floor of 1 as SpeedOfSlide.
             If value <= 0 Then
                 value = 1
             End If
-            speedForslide2x = value
+            SpeedOfSlide2v = value
         End Set
     End Property
     Private gradientModev As Drawing2D.LinearGradientMode = FrmHyperAero.GradientMode
@@ -317,7 +317,7 @@ Public MustInherit Class UseHyperAero
             setBlendv = value
         End Set
     End Property
-    Private grdangel As Single = FrmHyperAero.GradientAngel
+    Private GradientAngelv As Single = FrmHyperAero.GradientAngel
     ''' <summary>
     ''' set this or set gradient mode to change gradient angel.
     ''' </summary>
@@ -330,10 +330,10 @@ Public MustInherit Class UseHyperAero
     <[ReadOnly](False)> _
     Public Property GradientAngel() As Single
         Get
-            Return grdangel
+            Return GradientAngelv
         End Get
         Set(ByVal value As Single)
-            grdangel = value
+            GradientAngelv = value
         End Set
     End Property
 
@@ -532,7 +532,7 @@ Public MustInherit Class UseHyperAero
             _StartupActive = value
         End Set
     End Property
-    Private BackgorundGradientv As GradientBlend = FrmHyperAero.BackgroundGradient
+    Private BackgroundGradientv As GradientBlend = FrmHyperAero.BackgroundGradient
     ''' <summary>
     ''' Blends used to fill form.
     ''' </summary>
@@ -541,10 +541,10 @@ Public MustInherit Class UseHyperAero
     <Description("The ColorBlend used to fill the form")> _
     Public Property BackgroundGradient() As GradientBlend
         Get
-            Return BackgorundGradientv
+            Return BackgroundGradientv
         End Get
         Set(ByVal value As GradientBlend)
-            BackgorundGradientv = value
+            BackgroundGradientv = value
         End Set
     End Property
     ''' <summary>
@@ -632,7 +632,7 @@ Public MustInherit Class UseHyperAero
         End Set
     End Property
 
-    Private rtlv As Boolean = FrmHyperAero.RightToLeft
+    Private RightToLeftv As Boolean = FrmHyperAero.RightToLeft
     ''' <summary>
     ''' Is show text right to left?
     ''' </summary>
@@ -645,17 +645,17 @@ Public MustInherit Class UseHyperAero
     <[ReadOnly](False)> _
     Public Property RightToLeft() As Boolean
         Get
-            Return rtlv
+            Return RightToLeftv
         End Get
         Set(ByVal value As Boolean)
-            rtlv = value
+            RightToLeftv = value
         End Set
     End Property
     ''' <summary>
     ''' The window's image must be a Bitmap or Nothing. Any other image type makes this cast throw
     ''' while the object is being constructed.
     ''' </summary>
-    Private bgi As Drawing.Bitmap = CType(FrmHyperAero.BackgroundImage, Drawing.Bitmap)
+    Private BackgroundImagev As Drawing.Bitmap = CType(FrmHyperAero.BackgroundImage, Drawing.Bitmap)
     ''' <summary>
     ''' An image for background of the window.
     ''' </summary>
@@ -667,10 +667,10 @@ Public MustInherit Class UseHyperAero
     <Description("An image for background of the window.")> _
     Public Property BackgroundImage() As Bitmap
         Get
-            Return bgi
+            Return BackgroundImagev
         End Get
         Set(ByVal value As Bitmap)
-            bgi = value
+            BackgroundImagev = value
         End Set
     End Property
     Private backColorv As Drawing.Color = FrmHyperAero.BackColor
