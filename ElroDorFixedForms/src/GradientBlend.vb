@@ -44,7 +44,7 @@ Public Class GradientBlend
         ' side is widened to 1.
         If Bounds.Width = 0 Then Bounds.Width = 1
         If Bounds.Height = 0 Then Bounds.Height = 1
-        Dim G As Graphics = Graphics, GB As LinearGradientBrush
+        Dim GB As LinearGradientBrush
         If Options.UseGradientMode Then
             GB = New LinearGradientBrush(Bounds, Color.White, Color.White, Options.GradientMode) ' gradmode
         Else
@@ -67,14 +67,14 @@ Public Class GradientBlend
             ' the first blend colour. Position 0 of a path gradient is the outer edge, so the
             ' corners outside the ellipse continue the edge colour.
             Using SB As New SolidBrush(CB.Colors(0))
-                G.FillRectangle(SB, Bounds)
+                Graphics.FillRectangle(SB, Bounds)
             End Using
-            G.FillRectangle(PGB, Bounds)
+            Graphics.FillRectangle(PGB, Bounds)
             PGB.Dispose()
             P.Dispose()
         Else
             GB.InterpolationColors = CB
-            G.FillRectangle(GB, Bounds)
+            Graphics.FillRectangle(GB, Bounds)
         End If
         GB.Dispose()
     End Sub
@@ -143,10 +143,9 @@ Public Class BlendTypeEditor
                 'assign the Context to , so that the child Control classes
                 'can use it to modify the properties of the Currently selected Control
                 dropControl.Context = context
-                Dim Ob As Object = context.Instance()
                 ' The selected instance must expose a readable property with the name
                 ' PropertyName. It is read by late binding.
-                dropControl.OldGradient = CallByName(Ob, PropertyName, CallType.Get)
+                dropControl.OldGradient = CallByName(context.Instance, PropertyName, CallType.Get)
                 With dropControl
                     .LoadABlend(dropControl.OldGradient)
                 End With

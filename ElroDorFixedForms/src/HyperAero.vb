@@ -172,7 +172,7 @@ Public Class HyperAero
         ' Mouse capture is released first, so the window takes a title-bar press as if the user
         ' pressed its caption.
         ReleaseCapture()
-        AeroAPIs.SendMessage(Handle.ToInt32, WM_NCLBUTTONDOWN, HTCAPTION, 0)
+        AeroAPIs.SendMessage(Handle, WM_NCLBUTTONDOWN, HTCAPTION, 0)
     End Sub
 #End Region
 #Region " Non Client Area Paint "
@@ -188,7 +188,7 @@ Public Class HyperAero
             Return
         End If
         ' Uses the whole-window DC, so handlers draw in window coordinates, frame included.
-        Dim hdc As New IntPtr(AeroAPIs.GetWindowDC(Me.Handle.ToInt32))
+        Dim hdc As New IntPtr(AeroAPIs.GetWindowDC(Me.Handle))
         Dim g As Graphics = Graphics.FromHdc(hdc)
 
         OnPaintNonClientArea(New PaintEventArgs(g, New Rectangle(New Point(g.ClipBounds.Location.X, g.ClipBounds.Location.Y), g.ClipBounds.Size.ToSize)))
@@ -210,13 +210,13 @@ Public Class HyperAero
             InvalidateNonClientArea()
         End If
 
-        ' If the base handler returned 1 for a point on the glass, the result becomes 2, the
-        ' HTCAPTION value used by DragMove. Pressing on glass then drags the window like its title
+        ' If the base handler returned 1 for a point on the glass, the result becomes HTCAPTION,
+        ' the value DragMove sends. Pressing on glass then drags the window like its title
         ' bar.
         If AeroEnabled AndAlso DragAeroArea AndAlso (e.Msg = &H84 AndAlso e.Result = New IntPtr(1)) Then
             Dim cp As Point = PointToClient(MousePosition)
             If (Not IsOutsideMargins(cp, ClientSize)) Then
-                e.Result = New IntPtr(2)
+                e.Result = New IntPtr(HTCAPTION)
             End If
         End If
     End Sub
@@ -785,7 +785,6 @@ Public Class HyperAero
             TextRenderer.DrawText(Graphics, Text, Font, bounds, ForeColor, Format)
             Return
         End If
-        Dim hDirtyRgn As IntPtr = New IntPtr
         Dim Clip As System.Drawing.Region = Graphics.Clip
         Dim hAlphaRgn As IntPtr = Clip.GetHrgn(Graphics)
         Dim hdc As IntPtr = Graphics.GetHdc
@@ -822,10 +821,10 @@ Public Class HyperAero
         ' glow 9 give (4,4)-(101,31).
         Dim d As Integer = GlowSize \ 2
         Dim boundingExtent As New AeroAPIs.RECT(d, d, bounds.Width - GlowSize, bounds.Height - GlowSize)
-        hDirtyRgn = New IntPtr(AeroAPIs.DrawThemeTextEx(rdr.Handle, hMemDC, 0, 0, Text, -1, Format, boundingExtent, dto))
+        Dim Result As Integer = AeroAPIs.DrawThemeTextEx(rdr.Handle, hMemDC, 0, 0, Text, -1, Format, boundingExtent, dto)
         ' The result is copied back only when DrawThemeTextEx returns 0. On any other result the
         ' target is left untouched.
-        If hDirtyRgn.ToInt32 = 0 Then
+        If Result = 0 Then
             AeroAPIs.SelectObject(hdc, hAlphaRgn)
             AeroAPIs.BitBlt(hdc, bounds.Left, bounds.Top, bounds.Width, bounds.Height, hMemDC, 0, 0, &HCC0020)
         End If
@@ -1703,7 +1702,7 @@ Public Class HyperAero
         End Get
     End Property
 #End Region
-#Region "Sound"
+#Region "Blends"
     Private Function EnableBlends(ByVal ColorIn As Color()) As Color()
         If Enabled Then Return ColorIn
         Dim ColOut As New List(Of Color)
@@ -1720,7 +1719,6 @@ Public Class HyperAero
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         If GradientEnabled Then
-            Dim GraphicsH = e.Graphics
             Dim Options As New GradientOptions
             With Options
                 .Enabled = Enabled
